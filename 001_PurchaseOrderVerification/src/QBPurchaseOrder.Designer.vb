@@ -1,0 +1,10 @@
+Partial Class QBPurchaseOrder
+
+    Private Sub InitializeComponent()
+        '
+        'QBPurchaseOrder
+        '
+        Me.Name = "QBPurchaseOrder"
+    End Sub
+
+End Class
