@@ -1,0 +1,44 @@
+using System;
+using System.Collections;
+using LANLETIX.WinCE.Network;
+using Microsoft.WindowsCE.Forms;
+using Xunit;
+
+namespace Device.Tests
+{
+    public class MsgTrapTests
+    {
+        static void Handler(ref Message m) { m.Result = new IntPtr(m.Msg); }
+        static void Other(ref Message m) { }
+
+        [Fact]
+        public void TrapsAreEqualByMessageNumberAloneAndInvokeTheirHandler()
+        {
+            var a = new MsgTrap(0x312, Handler);
+            Assert.True(a == new MsgTrap(0x312, Other));
+            Assert.True(a.Equals(new MsgTrap(0x312, Other)));
+            Assert.Equal(a.GetHashCode(), new MsgTrap(0x312, Other).GetHashCode());
+            Assert.True(a != new MsgTrap(0x313, Handler));
+            Assert.False(a.Equals(null));
+            Assert.False(a.Equals(0x312));
+
+            var m = Message.Create(IntPtr.Zero, 0x312, IntPtr.Zero, IntPtr.Zero);
+            a.InvokeHandler(ref m);
+            Assert.Equal(new IntPtr(0x312), m.Result);
+        }
+
+        [Fact]
+        public void TrapsSortByMessageNumberAndRejectOtherObjects()
+        {
+            var traps = new ArrayList { new MsgTrap(30, Handler), new MsgTrap(10, Handler), new MsgTrap(20, Handler) };
+            traps.Sort(MsgTrap.sortMsg());
+            Assert.True((MsgTrap)traps[0] == new MsgTrap(10, Other) && (MsgTrap)traps[2] == new MsgTrap(30, Other));
+            Assert.True(new MsgTrap(1, Handler).CompareTo(new MsgTrap(2, Handler)) < 0);
+
+            Assert.Throws<ArgumentException>(() => new MsgTrap(1, Handler).CompareTo(null));
+            Assert.Throws<ArgumentException>(() => MsgTrap.sortMsg().Compare(new MsgTrap(1, Handler), "x"));
+            Assert.Throws<NullReferenceException>(() => { var m = new Message(); default(MsgTrap).InvokeHandler(ref m); });
+        }
+
+    }
+}
