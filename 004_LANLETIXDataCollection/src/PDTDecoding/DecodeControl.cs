@@ -9,6 +9,7 @@ namespace LANLETIX.DataCollection.PDTDecoding {
     using System.Windows.Forms;
     using LANLETIX.DataCollection.Common;
     using Microsoft.WindowsCE.Forms;
+    using Message = Microsoft.WindowsCE.Forms.Message;
 
     public class DecodeControl : DecodeBase, IPdtMsgHandler {
         private bool bDisposed;
