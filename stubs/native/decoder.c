@@ -34,7 +34,7 @@ static char scan_file[1024];
 static long scans_read;
 static int last_decode_ms;
 static Decode last, async_result;
-static int async_pending, async_cancel, async_timeout;
+static int async_pending, async_cancel;
 static void *async_hwnd;
 
 static long now_ms(void)
@@ -73,7 +73,7 @@ static int next_scan(Decode *d)
     }
     FILE *f = fopen(name, "r");
     if (!f) return d->result;
-    char line[MAX_MSG + 2];
+    char line[MAX_MSG + 1];
     long n = 0;
     while (fgets(line, sizeof line, f)) {
         line[strcspn(line, "\r\n")] = 0;
@@ -218,7 +218,7 @@ int decAsyncDecode(int timeout, void *hwnd)
         rc = RESULT_ERR_NOTCONNECTED;
     } else if (!async_pending) {
         pthread_t t;
-        async_pending = 1; async_cancel = 0; async_timeout = timeout; async_hwnd = hwnd;
+        async_pending = 1; async_cancel = 0; async_hwnd = hwnd;
         pthread_create(&t, NULL, async_scan, NULL);
         pthread_detach(t);
     }

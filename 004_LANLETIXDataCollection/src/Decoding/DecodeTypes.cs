@@ -64,8 +64,6 @@ namespace LANLETIX.DataCollection.Decoding
     public enum TriggerKeyEnum
     {
         TK_NONE = 0,
-        TK_SCAN = 0x2A,
-        TK_F9 = 0x78,
     }
 
     /// <summary>One scan's result as the decoding control reports it.</summary>
