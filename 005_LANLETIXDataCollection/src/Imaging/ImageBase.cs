@@ -98,6 +98,13 @@ namespace LANLETIX.DataCollection.Imaging
                 {
                     components.Dispose();
                 }
+                // The device context taken in the constructor goes back before its graphics object.
+                if (mainGds != null)
+                {
+                    mainGds.ReleaseHdc(mainHdc);
+                    mainGds.Dispose();
+                    mainGds = null;
+                }
 
                 // The trace is static, so disposing any one instance closes the trace shared by
                 // all of them.
@@ -1329,14 +1336,14 @@ namespace LANLETIX.DataCollection.Imaging
                     bTraceMode = value;
                     if (bTraceMode)
                     {
-                        if (this.trace != null) this.trace.Open(@"\Image.NET.log");
+                        if (trace != null) trace.Open(@"\Image.NET.log");
                         ImageDefs.imgConfigDebug(1, 8, ImgDebugOut.imgDbgOutLogfile);
                     }
                     else
                     {
                         // trace is static and shared by all instances, so closing it here also
                         // stops tracing for other controls.
-                        this.trace.Close();
+                        trace.Close();
                         ImageDefs.imgConfigDebug(0, 8, ImgDebugOut.imgDbgOutLogfile);
                     }
                 }
