@@ -229,7 +229,9 @@ Namespace Interop.QBFC10
         Public ReadOnly Property TxnDisplayModTxnType As New IQBENTxnDisplayModTxnTypeType
         Public ReadOnly Property TxnID As New IQBIDType
         Friend Overrides Function Run(ByVal c As QBCompany) As IResponse
-            Dim kind As String = TxnDisplayModTxnType.GetValue().ToString().Substring(5)
+            Dim kind As String = TxnDisplayModTxnType.GetAsString()
+            If Not kind.StartsWith("tdmtt") Then Return IResponse.Failed(3020, "The transaction type """ & kind & """ cannot be shown.")
+            kind = kind.Substring(5)
             Dim t As XElement = c.FindTxn(kind & "Ret", TxnID.GetAsString())
             If t Is Nothing Then Return IResponse.NotFound(TxnID.GetAsString())
             Console.Error.WriteLine("QuickBooks shows " & kind & " " & TxnID.GetValue() & " (ref number " & QBXml.Text(t, "RefNumber") & ")")

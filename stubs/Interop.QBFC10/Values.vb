@@ -352,7 +352,7 @@ Namespace Interop.QBFC10
             If val IsNot Nothing AndAlso val.IsSet() Then e.SetElementValue(name, val.GetText())
         End Sub
         Friend Function RefElement(ByVal name As String, ByVal target As XElement) As XElement
-            Return New XElement(name, New XElement("ListID", Text(target, "ListID")), New XElement("FullName", Text(target, "FullName")))
+            Return New XElement(name, New XElement("ListID", Text(target, "ListID")), New XElement("FullName", If(Text(target, "FullName"), Text(target, "Name"))))
         End Function
     End Module
 End Namespace
