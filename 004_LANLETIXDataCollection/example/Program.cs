@@ -24,6 +24,7 @@ namespace DataCollectionExample
         static int Main(string[] args)
         {
             string job = args.Length > 0 ? args[0] : "";
+            if (job == "image") return ImageJob.Run(args);
             if (job == "scan")
             {
                 using (var scanner = new Scanner())

@@ -272,6 +272,27 @@ namespace Device.Tests
             finally { Close(control); }
         }
 
+        class Dragged : ImageControl
+        {
+            public ScrollBar H { get { return hScrollbar; } }
+            public ScrollBar V { get { return vScrollbar; } }
+            public void MoveTo(int x, int y) { OnMouseMove(new MouseEventArgs(MouseButtons.Left, 0, x, y, 0)); }
+        }
+
+        [Fact]
+        public void DraggingPastTheImageStopsAtTheScrollRange()
+        {
+            using (var control = new Dragged { Bounds = new Rectangle(0, 0, 320, 240) })
+            {
+                control.MoveTo(5000, 5000);
+                Assert.Equal(control.H.Minimum, control.H.Value);
+                Assert.Equal(control.V.Minimum, control.V.Value);
+                control.MoveTo(-5000, -5000);
+                Assert.Equal(control.H.Maximum, control.H.Value);
+                Assert.Equal(control.V.Maximum, control.V.Value);
+            }
+        }
+
         [Fact]
         public void ControlPaintsInAWindow()
         {

@@ -138,8 +138,8 @@ namespace LANLETIX.DataCollection.WinCE.Imaging
 				// Dragging pans opposite to the finger, scaled by 100/zoom so that one screen
 				// pixel moves one screen pixel of image. At 50% zoom, a 10-pixel drag moves the
 				// scroll value by 20.
-				hScrollbar.Value = lastScrollX - (Int32)((e.X - lastMouseX) * ((100.0 / ZoomValue)));
-				vScrollbar.Value = lastScrollY - (Int32)((e.Y - lastMouseY) * ((100.0 / ZoomValue)));
+				hScrollbar.Value = Math.Min(Math.Max(lastScrollX - (Int32)((e.X - lastMouseX) * ((100.0 / ZoomValue))), hScrollbar.Minimum), hScrollbar.Maximum);
+				vScrollbar.Value = Math.Min(Math.Max(lastScrollY - (Int32)((e.Y - lastMouseY) * ((100.0 / ZoomValue))), vScrollbar.Minimum), vScrollbar.Maximum);
 			}
 		}
 
