@@ -184,6 +184,8 @@ namespace Device.Tests
                 var crop = Assert.Throws<ImageException>(() => control.CropImage(600, 0, 100, 10));
                 Assert.Equal(ImgResult.imgErrorInvalidParm, crop.ResultCode);
                 Assert.Equal("Invalid parameter", crop.Message);
+                Assert.Equal(ImgResult.imgErrorInvalidParm, Assert.Throws<ImageException>(() => control.DitherImage((DitherMode)7)).ResultCode);
+                Assert.Equal(ImgResult.imgErrorInvalidParm, Assert.Throws<ImageException>(() => control.FlipImage((FlipMode)7)).ResultCode);
 
                 control.EnableCapture = true;
                 try
@@ -223,6 +225,54 @@ namespace Device.Tests
                 Assert.Equal(W / 2, ImageDefs.imgWidth(control.ImageHandle));
                 control.OverlayWithBuffer("TEST", ImgAlignment.overlayBottom, 13, RasterOp.SRCCOPY);
                 using (var image = Saved(control)) Assert.Equal(0, Grey(image, W / 2 - 2, H / 2 - 1));
+            }
+            finally { Close(control); }
+        }
+
+        [Fact]
+        public void EachProcessingCallReachesTheLibraryWithItsLevel()
+        {
+            var control = Connected();
+            try
+            {
+                Capture(control);
+                string log = NativeLog.During(() =>
+                {
+                    control.AdjustContrast(80);
+                    control.AdjustBrightness(30);
+                    control.SharpenImage(20);
+                    control.DespeckleImage(3, Color.White);
+                    control.RankFilter((FilterRank)4);
+                    control.AverageImage();
+                    control.ApplyInfinityFilter();
+                    control.StretchHistogram();
+                    control.DitherImage(DitherMode.DM_DITHER16);
+                    control.OverlayWithTimeDate(ImgAlignment.overlayTop, 16, RasterOp.SRCCOPY);
+                });
+                foreach (string call in new[] { "imgContrast\\(0x\\w+, 153\\)", "imgBrightness\\(0x\\w+, -102\\)", "imgSharpen\\(0x\\w+, 27\\)",
+                    "imgDespeckle\\(0x\\w+, 3, 255\\)", "imgRankFilter\\(0x\\w+, 4\\)", "imgAverage\\(0x\\w+\\)", "imgInfinityFilter\\(0x\\w+\\)",
+                    "imgHistogramStretch\\(0x\\w+\\)", "imgDither16Color\\(0x\\w+\\)", "imgOverlayTimeDate\\(0x\\w+, 0, 16, 0xcc0020\\)" })
+                    Assert.Matches("imager: " + call + " = 0\\n", log);
+                Assert.Equal(ColorDepth.COLORS_16, control.GetColorDepth());
+            }
+            finally { Close(control); }
+        }
+
+        [Fact]
+        public void DisplayImageShowsTheBytesFirstRowAtTheTop()
+        {
+            var control = Connected();
+            try
+            {
+                byte[] data = new byte[64 * 48];
+                for (int i = 64; i < data.Length; i++) data[i] = 200;
+                control.DisplayImage(data, 32, 24, 2);
+                using (var image = Saved(control))
+                {
+                    Assert.Equal(new Size(64, 48), image.Size);
+                    Assert.Equal(0, Grey(image, 5, 0));
+                    Assert.Equal(200, Grey(image, 5, 47));
+                }
             }
             finally { Close(control); }
         }
