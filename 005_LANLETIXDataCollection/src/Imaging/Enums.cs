@@ -55,6 +55,10 @@ namespace LANLETIX.DataCollection.Imaging
 		DM_DITHER16
 	}
 
+	/// <summary>
+	/// HORIZONTAL and LAKE_REFLECT turn the image over its horizontal axis (top and bottom swap),
+	/// VERTICAL and MIRROR_REFLECT over its vertical axis (left and right swap).
+	/// </summary>
 	public enum FlipMode
 	{
 		HORIZONTAL = 0,
