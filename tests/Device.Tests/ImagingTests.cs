@@ -43,7 +43,7 @@ namespace Device.Tests
 
         static Bitmap Saved(ImageControl control)
         {
-            string file = Path.GetTempFileName() + ".bmp";
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".bmp");
             control.SaveFile(file, SaveFormat.SF_BMP, 100);
             var bitmap = new Bitmap(new MemoryStream(File.ReadAllBytes(file)));
             File.Delete(file);
@@ -110,7 +110,7 @@ namespace Device.Tests
         public void ACaptureSavedAndLoadedAgainKeepsItsSize()
         {
             var control = Connected();
-            string png = Path.GetTempFileName() + ".png";
+            string png = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".png");
             try
             {
                 Capture(control);
