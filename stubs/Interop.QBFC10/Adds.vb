@@ -12,7 +12,6 @@ Namespace Interop.QBFC10
         Public ReadOnly Property ItemRef As New IQBBaseRef
         Public ReadOnly Property Desc As New IQBStringType
         Public ReadOnly Property Quantity As New IQBQuanType
-        Public ReadOnly Property UnitOfMeasure As New IQBStringType
         Public ReadOnly Property Amount As New IQBAmountType
     End Class
     Public Class IItemLineAdd
@@ -43,7 +42,6 @@ Namespace Interop.QBFC10
     Public MustInherit Class QBTxnAdd
         Inherits QBRequest
         Public ReadOnly Property TxnDate As New IQBDateType
-        Public ReadOnly Property RefNumber As New IQBStringType
         Public ReadOnly Property Memo As New IQBStringType
         Public ReadOnly Property IncludeRetElementList As New IBSTRList
         Friend MustOverride ReadOnly Property Kind As String
@@ -60,7 +58,6 @@ Namespace Interop.QBFC10
             Dim err As IResponse = Header(c, t)
             If err IsNot Nothing Then Return err
             t.Add(New XElement("TxnDate", If(TxnDate.IsSet(), TxnDate.GetText(), now.Substring(0, 10))))
-            QBXml.Put(t, "RefNumber", RefNumber)
             QBXml.Put(t, "Memo", Memo)
             Dim raised As New List(Of KeyValuePair(Of XElement, Double))
             Dim total As Double = 0
@@ -86,7 +83,6 @@ Namespace Interop.QBFC10
                 End If
                 QBXml.Put(line, "Desc", l.Desc)
                 If l.Quantity.IsSet() OrElse l.LinkToTxn.TxnID.IsSet() Then line.Add(New XElement("Quantity", XmlConvert.ToString(qty)))
-                QBXml.Put(line, "UnitOfMeasure", l.UnitOfMeasure)
                 Dim amount As Double = If(l.Amount.IsSet(), l.Amount.GetValue(), Math.Round(qty * rate, 2))
                 If line.Element("ItemRef") IsNot Nothing Then line.Add(New XElement("Amount", XmlConvert.ToString(amount)))
                 total += amount
@@ -146,9 +142,7 @@ Namespace Interop.QBFC10
     Public Class IInvoiceAdd
         Inherits QBTxnAdd
         Public ReadOnly Property CustomerRef As New IQBBaseRef
-        Public ReadOnly Property ClassRef As New IQBBaseRef
         Public ReadOnly Property ARAccountRef As New IQBBaseRef
-        Public ReadOnly Property PONumber As New IQBStringType
         Public ReadOnly Property ItemSalesTaxRef As New IQBBaseRef
         Public ReadOnly Property CustomerSalesTaxCodeRef As New IQBBaseRef
         Public ReadOnly Property ORInvoiceLineAddList As New IORInvoiceLineAddList
@@ -172,11 +166,10 @@ Namespace Interop.QBFC10
                 Return ORInvoiceLineAddList.Items.Select(Function(a) CType(a.InvoiceLineAdd, QBLineAdd))
             End Get
         End Property
-        ''' <summary>Every reference set must be found; the ref number, when not given, follows the highest one.</summary>
+        ''' <summary>Every reference set must be found; the ref number follows the highest one.</summary>
         Friend Overrides Function Header(ByVal c As QBCompany, ByVal t As XElement) As IResponse
             Dim refs As New List(Of Tuple(Of String, IQBBaseRef, String, String())) From {
                 Tuple.Create("CustomerRef", CustomerRef, "Customer", {"CustomerRet"}),
-                Tuple.Create("ClassRef", ClassRef, "Class", {"ClassRet"}),
                 Tuple.Create("ARAccountRef", ARAccountRef, "Accounts Receivable Account", {"AccountRet"}),
                 Tuple.Create("ItemSalesTaxRef", ItemSalesTaxRef, "Item Sales Tax", {"ItemSalesTaxRet", "ItemSalesTaxGroupRet"}),
                 Tuple.Create("CustomerSalesTaxCodeRef", CustomerSalesTaxCodeRef, "Sales Tax Code", {"SalesTaxCodeRet"})}
@@ -189,15 +182,12 @@ Namespace Interop.QBFC10
                 t.Add(QBXml.RefElement(r.Item1, x))
                 If r.Item1 = "CustomerRef" AndAlso x.Element("BillAddress") IsNot Nothing Then t.Add(New XElement(x.Element("BillAddress")))
             Next
-            If Not RefNumber.IsSet() Then
-                Dim last As Long = 0
-                For Each n As String In c.Root.Elements("InvoiceRet").Select(Function(x) QBXml.Text(x, "RefNumber"))
-                    Dim v As Long
-                    If Long.TryParse(n, v) AndAlso v > last Then last = v
-                Next
-                RefNumber.SetValue(CStr(last + 1))
-            End If
-            QBXml.Put(t, "PONumber", PONumber)
+            Dim last As Long = 0
+            For Each n As String In c.Root.Elements("InvoiceRet").Select(Function(x) QBXml.Text(x, "RefNumber"))
+                Dim v As Long
+                If Long.TryParse(n, v) AndAlso v > last Then last = v
+            Next
+            t.Add(New XElement("RefNumber", last + 1))
             Return Nothing
         End Function
         Friend Overrides Function Answer(ByVal x As XElement) As Object
@@ -209,17 +199,15 @@ Namespace Interop.QBFC10
     Public Class IToDoAdd
         Inherits QBRequest
         Public ReadOnly Property Notes As New IQBStringType
-        Public ReadOnly Property ReminderDate As New IQBDateType
-        Public ReadOnly Property IncludeRetElementList As New IBSTRList
         Friend Overrides Function Run(ByVal c As QBCompany) As IResponse
             If Not Notes.IsSet() OrElse Notes.GetValue() = "" Then Return IResponse.Failed(3180, "A to-do needs its Notes.")
             Dim now As String = QBCompany.Stamp()
             Dim t As New XElement("ToDoRet", New XElement("ListID", c.NewID()), New XElement("TimeCreated", now), New XElement("TimeModified", now),
                                   New XElement("Notes", Notes.GetValue()), New XElement("IsActive", "true"),
-                                  New XElement("ReminderDate", If(ReminderDate.IsSet(), ReminderDate.GetText(), now.Substring(0, 10))), New XElement("IsDone", "false"))
+                                  New XElement("ReminderDate", now.Substring(0, 10)), New XElement("IsDone", "false"))
             c.Root.Add(t)
             c.Save()
-            Return IResponse.Ok(New IToDoRet(c.Shape(t, IncludeRetElementList, New IBSTRList, True)))
+            Return IResponse.Ok(New IToDoRet(t))
         End Function
     End Class
 
@@ -235,7 +223,7 @@ Namespace Interop.QBFC10
             Dim t As XElement = c.FindTxn(kind & "Ret", TxnID.GetAsString())
             If t Is Nothing Then Return IResponse.NotFound(TxnID.GetAsString())
             Console.Error.WriteLine("QuickBooks shows " & kind & " " & TxnID.GetValue() & " (ref number " & QBXml.Text(t, "RefNumber") & ")")
-            Return IResponse.Ok(Nothing, 0)
+            Return IResponse.Ok(Nothing)
         End Function
     End Class
 End Namespace

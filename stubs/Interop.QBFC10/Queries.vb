@@ -94,25 +94,10 @@ Namespace Interop.QBFC10
         End Property
     End Class
 
-    ''' <summary>A list query's choice: ListIDs or full names; with neither, every active entry.</summary>
-    Public Class IORListQuery
-        Public ReadOnly Property ListIDList As New IBSTRList
-        Public ReadOnly Property FullNameList As New IBSTRList
-        Friend Function Accepts(ByVal x As XElement) As Boolean
-            If ListIDList.Count > 0 Then Return ListIDList.Has(QBXml.Text(x, "ListID"))
-            If FullNameList.Count > 0 Then
-                Dim n As String = If(QBXml.Text(x, "FullName"), QBXml.Text(x, "Name"))
-                Return FullNameList.Items.Any(Function(s) String.Equals(s, n, StringComparison.OrdinalIgnoreCase))
-            End If
-            Return QBXml.Text(x, "IsActive") <> "false"
-        End Function
-    End Class
-
     Public Class IAccountListFilter
         Public ReadOnly Property AccountTypeList As New IENAccountTypeList
     End Class
     Public Class IORAccountListQuery
-        Inherits IORListQuery
         Public ReadOnly Property AccountListFilter As New IAccountListFilter
     End Class
 #End Region
@@ -152,7 +137,7 @@ Namespace Interop.QBFC10
             End If
             If found.Count = 0 Then Return IResponse.NoRecords()
             Dim lines As Boolean = IncludeLineItems.IsSet() AndAlso IncludeLineItems.GetValue()
-            Return IResponse.Ok(MakeList(found.Select(Function(x) c.Shape(x, IncludeRetElementList, OwnerIDList, lines))), found.Count)
+            Return IResponse.Ok(MakeList(found.Select(Function(x) c.Shape(x, IncludeRetElementList, OwnerIDList, lines))))
         End Function
     End Class
 
@@ -228,33 +213,26 @@ Namespace Interop.QBFC10
         End Function
     End Class
 
-    ''' <summary>A list query over the entries of the given kinds that the ORListQuery accepts.</summary>
+    ''' <summary>A list query: the active entries of the given kinds.</summary>
     Public MustInherit Class QBListQuery
         Inherits QBRequest
         Public ReadOnly Property IncludeRetElementList As New IBSTRList
         Public ReadOnly Property OwnerIDList As New IBSTRList
-        Friend MustOverride ReadOnly Property Query As IORListQuery
         Friend MustOverride ReadOnly Property Kinds As String()
         Friend MustOverride Function MakeList(ByVal found As IEnumerable(Of XElement)) As Object
         Friend Overridable Function Accepts(ByVal x As XElement) As Boolean
             Return True
         End Function
         Friend Overrides Function Run(ByVal c As QBCompany) As IResponse
-            Dim found As List(Of XElement) = c.Root.Elements().Where(Function(x) Kinds.Contains(x.Name.LocalName) AndAlso Query.Accepts(x) AndAlso Accepts(x)).ToList()
+            Dim found As List(Of XElement) = c.Root.Elements().Where(Function(x) Kinds.Contains(x.Name.LocalName) AndAlso QBXml.Text(x, "IsActive") <> "false" AndAlso Accepts(x)).ToList()
             If found.Count = 0 Then Return IResponse.NoRecords()
-            Return IResponse.Ok(MakeList(found.Select(Function(x) c.Shape(x, IncludeRetElementList, OwnerIDList, True))), found.Count)
+            Return IResponse.Ok(MakeList(found.Select(Function(x) c.Shape(x, IncludeRetElementList, OwnerIDList, True))))
         End Function
     End Class
 
     ''' <summary>Items of every kind; each answer's member named after the item's kind is set.</summary>
     Public Class IItemQuery
         Inherits QBListQuery
-        Public ReadOnly Property ORListQuery As New IORListQuery
-        Friend Overrides ReadOnly Property Query As IORListQuery
-            Get
-                Return ORListQuery
-            End Get
-        End Property
         Friend Overrides ReadOnly Property Kinds As String()
             Get
                 Return QBCompany.ItemKinds
@@ -269,12 +247,6 @@ Namespace Interop.QBFC10
 
     Public Class IItemDiscountQuery
         Inherits QBListQuery
-        Public ReadOnly Property ORListQuery As New IORListQuery
-        Friend Overrides ReadOnly Property Query As IORListQuery
-            Get
-                Return ORListQuery
-            End Get
-        End Property
         Friend Overrides ReadOnly Property Kinds As String()
             Get
                 Return {"ItemDiscountRet"}
@@ -289,12 +261,6 @@ Namespace Interop.QBFC10
 
     Public Class IUnitOfMeasureSetQuery
         Inherits QBListQuery
-        Public ReadOnly Property ORListQuery As New IORListQuery
-        Friend Overrides ReadOnly Property Query As IORListQuery
-            Get
-                Return ORListQuery
-            End Get
-        End Property
         Friend Overrides ReadOnly Property Kinds As String()
             Get
                 Return {"UnitOfMeasureSetRet"}
@@ -311,11 +277,6 @@ Namespace Interop.QBFC10
     Public Class IAccountQuery
         Inherits QBListQuery
         Public ReadOnly Property ORAccountListQuery As New IORAccountListQuery
-        Friend Overrides ReadOnly Property Query As IORListQuery
-            Get
-                Return ORAccountListQuery
-            End Get
-        End Property
         Friend Overrides ReadOnly Property Kinds As String()
             Get
                 Return {"AccountRet"}

@@ -12,12 +12,10 @@ Namespace Interop.QBFC10
             MyBase.New(e)
         End Sub
         Public ReadOnly Property TxnID As IQBIDType = Id("TxnID")
-        Public ReadOnly Property TimeCreated As IQBDateTimeType = Time("TimeCreated")
         Public ReadOnly Property TimeModified As IQBDateTimeType = Time("TimeModified")
         Public ReadOnly Property RefNumber As IQBStringType = Str("RefNumber")
         Public ReadOnly Property VendorRef As IQBBaseRef = Ref("VendorRef")
         Public ReadOnly Property ClassRef As IQBBaseRef = Ref("ClassRef")
-        Public ReadOnly Property TxnDate As IQBDateType = Day("TxnDate")
         Public ReadOnly Property ExpectedDate As IQBDateType = Day("ExpectedDate")
         Public ReadOnly Property DueDate As IQBDateType = Day("DueDate")
         Public ReadOnly Property VendorAddress As IAddress = Addr("VendorAddress")
@@ -27,8 +25,6 @@ Namespace Interop.QBFC10
         Public ReadOnly Property VendorMsg As IQBStringType = Str("VendorMsg")
         Public ReadOnly Property IsToBePrinted As IQBBoolType = Bool("IsToBePrinted")
         Public ReadOnly Property IsManuallyClosed As IQBBoolType = Bool("IsManuallyClosed")
-        Public ReadOnly Property IsFullyReceived As IQBBoolType = Bool("IsFullyReceived")
-        Public ReadOnly Property TotalAmount As IQBAmountType = Amt("TotalAmount")
         Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
         Public ReadOnly Property ORPurchaseOrderLineRetList As IORPurchaseOrderLineRetList =
             Lst(Of IORPurchaseOrderLineRetList, IORPurchaseOrderLineRet)(Function(x) If(QBCompany.IsLine(x), New IORPurchaseOrderLineRet(x), Nothing))
@@ -97,12 +93,10 @@ Namespace Interop.QBFC10
             MyBase.New(e)
         End Sub
         Public ReadOnly Property TxnID As IQBIDType = Id("TxnID")
-        Public ReadOnly Property TimeCreated As IQBDateTimeType = Time("TimeCreated")
         Public ReadOnly Property TimeModified As IQBDateTimeType = Time("TimeModified")
         Public ReadOnly Property RefNumber As IQBStringType = Str("RefNumber")
         Public ReadOnly Property CustomerRef As IQBBaseRef = Ref("CustomerRef")
         Public ReadOnly Property ClassRef As IQBBaseRef = Ref("ClassRef")
-        Public ReadOnly Property TxnDate As IQBDateType = Day("TxnDate")
         Public ReadOnly Property ShipDate As IQBDateType = Day("ShipDate")
         Public ReadOnly Property DueDate As IQBDateType = Day("DueDate")
         Public ReadOnly Property BillAddress As IAddress = Addr("BillAddress")
@@ -113,10 +107,8 @@ Namespace Interop.QBFC10
         Public ReadOnly Property CustomerMsgRef As IQBBaseRef = Ref("CustomerMsgRef")
         Public ReadOnly Property IsToBePrinted As IQBBoolType = Bool("IsToBePrinted")
         Public ReadOnly Property IsManuallyClosed As IQBBoolType = Bool("IsManuallyClosed")
-        Public ReadOnly Property IsFullyInvoiced As IQBBoolType = Bool("IsFullyInvoiced")
         Public ReadOnly Property ItemSalesTaxRef As IQBBaseRef = Ref("ItemSalesTaxRef")
         Public ReadOnly Property CustomerSalesTaxCodeRef As IQBBaseRef = Ref("CustomerSalesTaxCodeRef")
-        Public ReadOnly Property TotalAmount As IQBAmountType = Amt("TotalAmount")
         Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
         Public ReadOnly Property ORSalesOrderLineRetList As IORSalesOrderLineRetList =
             Lst(Of IORSalesOrderLineRetList, IORSalesOrderLineRet)(Function(x) If(QBCompany.IsLine(x), New IORSalesOrderLineRet(x), Nothing))
@@ -184,13 +176,10 @@ Namespace Interop.QBFC10
             MyBase.New(e)
         End Sub
         Public ReadOnly Property TxnID As IQBIDType = Id("TxnID")
-        Public ReadOnly Property TimeCreated As IQBDateTimeType = Time("TimeCreated")
         Public ReadOnly Property TimeModified As IQBDateTimeType = Time("TimeModified")
         Public ReadOnly Property RefNumber As IQBStringType = Str("RefNumber")
         Public ReadOnly Property CustomerRef As IQBBaseRef = Ref("CustomerRef")
         Public ReadOnly Property ClassRef As IQBBaseRef = Ref("ClassRef")
-        Public ReadOnly Property ARAccountRef As IQBBaseRef = Ref("ARAccountRef")
-        Public ReadOnly Property TxnDate As IQBDateType = Day("TxnDate")
         Public ReadOnly Property ShipDate As IQBDateType = Day("ShipDate")
         Public ReadOnly Property DueDate As IQBDateType = Day("DueDate")
         Public ReadOnly Property BillAddress As IAddress = Addr("BillAddress")
@@ -200,9 +189,6 @@ Namespace Interop.QBFC10
         Public ReadOnly Property Memo As IQBStringType = Str("Memo")
         Public ReadOnly Property CustomerMsgRef As IQBBaseRef = Ref("CustomerMsgRef")
         Public ReadOnly Property IsToBePrinted As IQBBoolType = Bool("IsToBePrinted")
-        Public ReadOnly Property Subtotal As IQBAmountType = Amt("Subtotal")
-        Public ReadOnly Property ItemSalesTaxRef As IQBBaseRef = Ref("ItemSalesTaxRef")
-        Public ReadOnly Property CustomerSalesTaxCodeRef As IQBBaseRef = Ref("CustomerSalesTaxCodeRef")
         Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
         Public ReadOnly Property ORInvoiceLineRetList As IORInvoiceLineRetList =
             Lst(Of IORInvoiceLineRetList, IORInvoiceLineRet)(Function(x) If(QBCompany.IsLine(x), New IORInvoiceLineRet(x), Nothing))
@@ -264,13 +250,6 @@ Namespace Interop.QBFC10
             MyBase.New(e)
         End Sub
         Public ReadOnly Property TxnID As IQBIDType = Id("TxnID")
-        Public ReadOnly Property TimeCreated As IQBDateTimeType = Time("TimeCreated")
-        Public ReadOnly Property TimeModified As IQBDateTimeType = Time("TimeModified")
-        Public ReadOnly Property RefNumber As IQBStringType = Str("RefNumber")
-        Public ReadOnly Property VendorRef As IQBBaseRef = Ref("VendorRef")
-        Public ReadOnly Property TxnDate As IQBDateType = Day("TxnDate")
-        Public ReadOnly Property Memo As IQBStringType = Str("Memo")
-        Public ReadOnly Property TotalAmount As IQBAmountType = Amt("TotalAmount")
     End Class
 
     Public Class IToDoRet
@@ -279,11 +258,7 @@ Namespace Interop.QBFC10
             MyBase.New(e)
         End Sub
         Public ReadOnly Property ListID As IQBIDType = Id("ListID")
-        Public ReadOnly Property TimeCreated As IQBDateTimeType = Time("TimeCreated")
         Public ReadOnly Property Notes As IQBStringType = Str("Notes")
-        Public ReadOnly Property ReminderDate As IQBDateType = Day("ReminderDate")
-        Public ReadOnly Property IsActive As IQBBoolType = Bool("IsActive")
-        Public ReadOnly Property IsDone As IQBBoolType = Bool("IsDone")
     End Class
 #End Region
 
@@ -294,9 +269,6 @@ Namespace Interop.QBFC10
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property ProductName As IQBStringType = Str("ProductName")
-        Public ReadOnly Property MajorVersion As IQBStringType = Str("MajorVersion")
-        Public ReadOnly Property MinorVersion As IQBStringType = Str("MinorVersion")
         Public ReadOnly Property Country As IQBStringType = Str("Country")
         Public ReadOnly Property SupportedQBXMLVersionList As IBSTRList = Versions()
         Private Function Versions() As IBSTRList
@@ -320,13 +292,7 @@ Namespace Interop.QBFC10
         Public ReadOnly Property ListID As IQBIDType = Id("ListID")
         Public ReadOnly Property Name As IQBStringType = Str("Name")
         Public ReadOnly Property FullName As IQBStringType = Str("FullName")
-        Public ReadOnly Property IsActive As IQBBoolType = Bool("IsActive")
-        Public ReadOnly Property AccountType As IQBENAccountTypeType = AcctType()
         Public ReadOnly Property AccountNumber As IQBStringType = Str("AccountNumber")
-        Private Function AcctType() As IQBENAccountTypeType
-            Dim s As String = QBXml.Text(E, "AccountType")
-            Return If(s Is Nothing, Nothing, QBXml.Make(Of IQBENAccountTypeType)("at" & s))
-        End Function
     End Class
 
     ''' <summary>The members every kind of item answers with.</summary>
@@ -336,13 +302,9 @@ Namespace Interop.QBFC10
             MyBase.New(e)
         End Sub
         Public ReadOnly Property ListID As IQBIDType = Id("ListID")
-        Public ReadOnly Property TimeModified As IQBDateTimeType = Time("TimeModified")
         Public ReadOnly Property Name As IQBStringType = Str("Name")
         Public ReadOnly Property FullName As IQBStringType = Str("FullName")
-        Public ReadOnly Property IsActive As IQBBoolType = Bool("IsActive")
         Public ReadOnly Property UnitOfMeasureSetRef As IQBBaseRef = Ref("UnitOfMeasureSetRef")
-        Public ReadOnly Property SalesDesc As IQBStringType = Str("SalesDesc")
-        Public ReadOnly Property PurchaseDesc As IQBStringType = Str("PurchaseDesc")
         Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
     End Class
 
@@ -438,7 +400,6 @@ Namespace Interop.QBFC10
         End Sub
         Public ReadOnly Property ListID As IQBIDType = Id("ListID")
         Public ReadOnly Property Name As IQBStringType = Str("Name")
-        Public ReadOnly Property IsActive As IQBBoolType = Bool("IsActive")
         Public ReadOnly Property BaseUnit As IBaseUnit = If(E.Element("BaseUnit") Is Nothing, Nothing, New IBaseUnit(E.Element("BaseUnit")))
         Public ReadOnly Property RelatedUnitList As IRelatedUnitList =
             Lst(Of IRelatedUnitList, IRelatedUnit)(Function(x) If(x.Name.LocalName = "RelatedUnit", New IRelatedUnit(x), Nothing))

@@ -35,7 +35,7 @@ Namespace Interop.QBFC10
             m_connected = False
         End Sub
         Public Function CreateMsgSetRequest(ByVal Country As String, ByVal qbXMLMajorVersion As Short, ByVal qbXMLMinorVersion As Short) As IMsgSetRequest
-            Return New IMsgSetRequest(Country, qbXMLMajorVersion, qbXMLMinorVersion)
+            Return New IMsgSetRequest
         End Function
         ''' <summary>Runs the requests in order; each gets its own response.</summary>
         Public Function DoRequests(ByVal request As IMsgSetRequest) As IMsgSetResponse
@@ -56,15 +56,7 @@ Namespace Interop.QBFC10
 
     Public Class IMsgSetRequest
         Friend ReadOnly Requests As New List(Of QBRequest)
-        Public ReadOnly Property Country As String
-        Public ReadOnly Property QBXMLMajorVersion As Short
-        Public ReadOnly Property QBXMLMinorVersion As Short
 
-        Friend Sub New(ByVal country As String, ByVal major As Short, ByVal minor As Short)
-            Me.Country = country
-            QBXMLMajorVersion = major
-            QBXMLMinorVersion = minor
-        End Sub
         Private Function Add(Of T As QBRequest)(ByVal r As T) As T
             Requests.Add(r)
             Return r
@@ -125,29 +117,25 @@ Namespace Interop.QBFC10
     ''' </summary>
     Public Class IResponse
         Public ReadOnly Property StatusCode As Integer
-        Public ReadOnly Property StatusSeverity As String
         Public ReadOnly Property StatusMessage As String
         Public ReadOnly Property Detail As Object
-        Public ReadOnly Property RetCount As Integer
 
-        Friend Sub New(ByVal code As Integer, ByVal message As String, ByVal detail As Object, ByVal count As Integer)
+        Friend Sub New(ByVal code As Integer, ByVal message As String, ByVal detail As Object)
             StatusCode = code
-            StatusSeverity = If(code = 0, "Info", If(code = 1 OrElse code = 500, "Warn", "Error"))
             StatusMessage = message
             Me.Detail = detail
-            RetCount = count
         End Sub
-        Friend Shared Function Ok(ByVal detail As Object, Optional ByVal count As Integer = 1) As IResponse
-            Return New IResponse(0, "Status OK", detail, count)
+        Friend Shared Function Ok(ByVal detail As Object) As IResponse
+            Return New IResponse(0, "Status OK", detail)
         End Function
         Friend Shared Function NoRecords() As IResponse
-            Return New IResponse(1, "No records in the company file match the query.", Nothing, 0)
+            Return New IResponse(1, "No records in the company file match the query.", Nothing)
         End Function
         Friend Shared Function NotFound(ByVal id As String) As IResponse
-            Return New IResponse(500, "The object """ & id & """ asked for was not found in the company file.", Nothing, 0)
+            Return New IResponse(500, "The object """ & id & """ asked for was not found in the company file.", Nothing)
         End Function
         Friend Shared Function Failed(ByVal code As Integer, ByVal message As String) As IResponse
-            Return New IResponse(code, message, Nothing, 0)
+            Return New IResponse(code, message, Nothing)
         End Function
     End Class
 

@@ -25,11 +25,7 @@ Namespace Interop.QBFC10
         Public Overrides Function IsSet() As Boolean
             Return m_set
         End Function
-        Public Sub Unset()
-            m_value = Nothing
-            m_set = False
-        End Sub
-        Public Function GetAsString() As String
+        Friend Function GetAsString() As String
             Return If(m_set, GetText(), "")
         End Function
 
@@ -50,8 +46,6 @@ Namespace Interop.QBFC10
                 o = XmlConvert.ToBoolean(text.Trim().ToLowerInvariant())
             ElseIf GetType(T) Is GetType(Double) Then
                 o = XmlConvert.ToDouble(text.Trim())
-            ElseIf GetType(T) Is GetType(Integer) Then
-                o = XmlConvert.ToInt32(text.Trim())
             Else
                 o = [Enum].Parse(GetType(T), text.Trim(), True)
             End If
@@ -92,9 +86,6 @@ Namespace Interop.QBFC10
     Public Class IQBFloatType
         Inherits QBValue(Of Double)
     End Class
-    Public Class IQBIntType
-        Inherits QBValue(Of Integer)
-    End Class
     Public Class IQBDateType
         Inherits QBValue(Of Date)
         Friend Overrides ReadOnly Property DateOnly As Boolean
@@ -116,9 +107,6 @@ Namespace Interop.QBFC10
                 Return m_dateOnly
             End Get
         End Property
-    End Class
-    Public Class IQBENAccountTypeType
-        Inherits QBValue(Of ENAccountType)
     End Class
     Public Class IQBENTxnDisplayModTxnTypeType
         Inherits QBValue(Of ENTxnDisplayModTxnType)
@@ -309,7 +297,6 @@ Namespace Interop.QBFC10
         Public ReadOnly Property State As IQBStringType = Str("State")
         Public ReadOnly Property PostalCode As IQBStringType = Str("PostalCode")
         Public ReadOnly Property Country As IQBStringType = Str("Country")
-        Public ReadOnly Property Note As IQBStringType = Str("Note")
     End Class
 
     ''' <summary>A custom field value. OwnerID "0" marks the public custom fields.</summary>
