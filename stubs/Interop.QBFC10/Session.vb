@@ -1,6 +1,4 @@
 ' Stand-in for QuickBooks' QBFC 10 interop and for QuickBooks itself: the session, message sets, responses and the company file.
-Imports System.Runtime.InteropServices
-
 Namespace Interop.QBFC10
 
     ''' <summary>
