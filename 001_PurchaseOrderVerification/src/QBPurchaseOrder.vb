@@ -237,7 +237,7 @@ Partial Public Class QBPurchaseOrder
                 pos.IncludeRetElementList.Add("VendorAddress")
                 pos.IncludeRetElementList.Add("ShipAddress")
                 pos.IncludeRetElementList.Add("ShipMethodRef")
-                pos.IncludeRetElementList.Add("VendorMsgRef")
+                pos.IncludeRetElementList.Add("VendorMsg")
                 pos.IncludeRetElementList.Add("Memo")
                 pos.IncludeRetElementList.Add("IsToBePrinted")
                 pos.IncludeRetElementList.Add("PurchaseOrderLineRet")
@@ -413,7 +413,7 @@ Partial Public Class QBPurchaseOrder
             End Try
             Try
                 ' Apostrophes are doubled because the name goes into a DataTable filter string.
-                tr = CType(QBD.TxnLine.Select("Txn = '" & hr.TxnID & "' And Name = '" & _
+                tr = CType(QBD.TxnLine.Select("TxnID = '" & hr.TxnID & "' And Name = '" & _
                             itemname.Replace("'", "''") & "'")(0), QBData.TxnLineRow)
             Catch ex As Exception
 

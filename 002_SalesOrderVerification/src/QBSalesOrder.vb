@@ -237,6 +237,7 @@ Public Class QBSalesOrder
                     .IncludeRetElementList.Add("ShipAddress")
                     .IncludeRetElementList.Add("ShipMethodRef")
                     .IncludeRetElementList.Add("Memo")
+                    .IncludeRetElementList.Add("CustomerMsgRef")
                     .IncludeRetElementList.Add("IsToBePrinted")
                     .IncludeRetElementList.Add("IsManuallyClosed")
                     .IncludeRetElementList.Add("PONumber")
@@ -355,7 +356,7 @@ Public Class QBSalesOrder
                 iuc = 1
             End Try
 
-            Try : txn = CType(QBD.TxnLine.Select("Txn = '" & hr.TxnID & "' And Name = '" & it.Replace("'", "''") & "'")(0), TxnLineRow) : Catch ex As Exception : End Try
+            Try : txn = CType(QBD.TxnLine.Select("TxnID = '" & hr.TxnID & "' And Name = '" & it.Replace("'", "''") & "'")(0), TxnLineRow) : Catch ex As Exception : End Try
             If l.Quantity Is Nothing Then IQty = 1 Else IQty = l.Quantity.GetValue
             GetGroupClosedInvoiced(Closed, Invoiced, l.SalesOrderLineRetList, IQty)
 
@@ -403,7 +404,7 @@ Public Class QBSalesOrder
                         .PrevQty = Invoiced / iuc
                         .ScanQty = 0
                         .RemQty = .LineQty - .PrevQty
-                        hr.ItemCount += (.LineQty) / iuc
+                        hr.ItemCount += .LineQty
                         .Unit = iu
                         .Conversion = iuc
                     End If
