@@ -6,7 +6,7 @@ Namespace Verification
     ''' The program's main window: loads transactions by date or ref number, lists them and their
     ''' lines under the part's captions, prints them, shows one in QuickBooks and opens the help.
     ''' </summary>
-    Public Class MainWindow
+    Partial Public Class MainWindow
         Inherits Form
 
         Private ReadOnly m_base As QBBaseClass
@@ -39,7 +39,7 @@ Namespace Verification
             Dim helpItem As New ToolStripMenuItem(base.ProgramName & " &Help", Nothing, Sub(s, e) base.ShowHelp(Me, "Main"))
             helpItem.ShortcutKeys = Keys.F1
             help.DropDownItems.Add(helpItem)
-            menu.Items.AddRange(New ToolStripItem() {file, txn, PrintMenu, help})
+            menu.Items.AddRange(New ToolStripItem() {file, txn, PrintMenu, HandheldMenu(), help})
 
             Dim bar As New FlowLayoutPanel
             bar.Dock = DockStyle.Top
@@ -87,6 +87,7 @@ Namespace Verification
             Controls.Add(bar)
             Controls.Add(menu)
             MainMenuStrip = menu
+            LoadKept()
         End Sub
 
         Private Shared Function Caption(ByVal text As String) As Label
@@ -134,6 +135,7 @@ Namespace Verification
                 If open = 0 Then t.Status = m_base.CompletedInFull Else t.Status = String.Empty
             Next
             If Transactions.Rows.Count > 0 AndAlso Transactions.SelectedRows.Count = 0 Then Transactions.Rows(0).Selected = True
+            ShowCounts()
             ShowLines()
         End Sub
 

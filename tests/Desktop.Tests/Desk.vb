@@ -22,6 +22,8 @@ Public Module Desk
             <ItemServiceRet><ListID>I3</ListID><FullName>Freight</FullName></ItemServiceRet>
             <ItemGroupRet><ListID>I4</ListID><FullName>Kit</FullName><UnitOfMeasureSetRef><ListID>U1</ListID><FullName>Count</FullName></UnitOfMeasureSetRef></ItemGroupRet>
             <ItemDiscountRet><ListID>I5</ListID><FullName>Discount</FullName></ItemDiscountRet>
+            <AccountRet><ListID>A1</ListID><FullName>Accounts Receivable</FullName><AccountType>AccountsReceivable</AccountType><AccountNumber>1200</AccountNumber></AccountRet>
+            <AccountRet><ListID>A2</ListID><FullName>Checking</FullName><AccountType>Bank</AccountType></AccountRet>
             <VendorRet><ListID>V1</ListID><FullName>Acme Supply</FullName></VendorRet>
             <CustomerRet><ListID>C1</ListID><FullName>Bob's Shop</FullName></CustomerRet>
             <PurchaseOrderRet><TxnID>PO-1</TxnID><TimeModified>2026-12-01T10:00:00</TimeModified><RefNumber>7</RefNumber>
@@ -70,10 +72,17 @@ Public Module Desk
         Return p
     End Function
 
+    ''' <summary>A new empty folder.</summary>
+    Public Function NewFolder() As String
+        Dim p As String = Path.Combine(Path.GetTempPath(), "desktop-tests-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(p)
+        Return p
+    End Function
+
     ''' <summary>Sets the part up as Sub Main and VMain do, on the company, and shows its main window.</summary>
     Public Function Open(ByVal part As QBBaseClass, Optional ByVal company As XElement = Nothing) As MainWindow
         WriteCompany(If(company, SampleCompany()))
-        Globals.AppPath = AppDomain.CurrentDomain.BaseDirectory
+        Globals.AppPath = NewFolder()
         Globals.base = part
         Dim qbd As New QBData
         Assert.True(part.OpenCompany(qbd))
@@ -130,6 +139,11 @@ Public Class Dialogs
             ElseIf f.GetType.Name = "MessageBoxForm" Then
                 Dim text As Object = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
                 Seen.Add(f.Text & ": " & CStr(text))
+            ElseIf TypeOf f Is AccountDialog Then
+                Dim a As AccountDialog = CType(f, AccountDialog)
+                Seen.Add("accounts: " & String.Join(", ", a.Accounts.Items.Cast(Of Object).Select(Function(o) o.ToString)))
+                a.DialogResult = DialogResult.OK
+                Continue For
             ElseIf m_closeMain AndAlso TypeOf f Is MainWindow Then
                 Seen.Add("main window: " & f.Text)
             Else

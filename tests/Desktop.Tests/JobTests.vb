@@ -196,7 +196,7 @@ Public Class JobTests
         Try
             Assert.Equal("Introduction.htm", p.HelpTopic("Main"))
             Assert.Equal(Path.Combine(Globals.AppPath, manual), p.HelpFile)
-            Dim help As ToolStripMenuItem = CType(w.MainMenuStrip.Items(3), ToolStripMenuItem)
+            Dim help As ToolStripMenuItem = w.MainMenuStrip.Items.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "&Help")
             help.DropDownItems(0).PerformClick()
         Finally
             Close(w)
