@@ -830,7 +830,7 @@ Partial Public Class QBPurchaseOrder
             Else
                 m_lastvendor = poRet.VendorRef.ListID.GetValue
             End If
-            For i = 0 To poRet.ORPurchaseOrderLineRetList.Count - 1
+            For i = 0 To If(poRet.ORPurchaseOrderLineRetList Is Nothing, 0, poRet.ORPurchaseOrderLineRetList.Count) - 1
                 With poRet.ORPurchaseOrderLineRetList.GetAt(i)
                     If .PurchaseOrderLineGroupRet Is Nothing Then
                         GetLine(IRD, rows(st).TxnID, .PurchaseOrderLineRet)
@@ -973,7 +973,7 @@ Partial Public Class QBPurchaseOrder
             Qty = line.Quantity.GetValue
         End If
         If gqty <> 0 Then
-            gqty = CDbl(Qty = FixFloat(Qty / gqty))
+            gqty = FixFloat(Qty / gqty)
         Else
             gqty = 1
         End If

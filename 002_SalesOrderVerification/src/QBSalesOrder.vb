@@ -740,7 +740,7 @@ Public Class QBSalesOrder
         Dim msgSetResults As IMsgSetResponse = Sess.DoRequests(MsgSetRequest)
         If msgSetResults.ResponseList.GetAt(0).StatusCode = 0 Then
             Dim sor As ISalesOrderRet = msgSetResults.ResponseList.GetAt(0).Detail.GetAt(0)
-            For k As Integer = 0 To sor.ORSalesOrderLineRetList.Count - 1
+            For k As Integer = 0 To If(sor.ORSalesOrderLineRetList Is Nothing, 0, sor.ORSalesOrderLineRetList.Count) - 1
                 Dim ol As IORSalesOrderLineRet = sor.ORSalesOrderLineRetList.GetAt(k)
                 If Not sor.CustomerSalesTaxCodeRef Is Nothing AndAlso Not sor.CustomerSalesTaxCodeRef.ListID Is Nothing Then
                     CustTaxCode = sor.CustomerSalesTaxCodeRef.ListID.GetValue()
@@ -821,6 +821,7 @@ Public Class QBSalesOrder
             If gn <> irlines(i).ItemName Then
                 AddToIItems(ird, irlines, st, i - 1, New UpdateLine(u, gn))
                 st = i
+                gn = irlines(i).ItemName
             End If
         Next
         AddToIItems(ird, irlines, st, i - 1, New UpdateLine(u, gn))

@@ -6,16 +6,16 @@ Imports Sales_Order_Verification
 Public Class HandheldTests
 
     ''' <summary>A transaction file as the handheld writes it back: HD, then DT lines with counts, each with its LI lines.</summary>
-    Private Shared Function Counted(ByVal txnID As String, ByVal refN As String, ByVal who As String, ByVal status As String, ByVal ParamArray recs() As String) As String
+    Friend Shared Function Counted(ByVal txnID As String, ByVal refN As String, ByVal who As String, ByVal status As String, ByVal ParamArray recs() As String) As String
         Return String.Join(vbCrLf, {String.Join(vbTab, {"HD", txnID, refN, who, "12/10/2026", status, "1", ""})}.Concat(recs)) & vbCrLf
     End Function
 
-    Private Shared Function DT(ByVal name As String, ByVal qty As Double, ByVal cnt As Double, Optional ByVal ucnv As Double = 1) As String
+    Friend Shared Function DT(ByVal name As String, ByVal qty As Double, ByVal cnt As Double, Optional ByVal ucnv As Double = 1) As String
         Return String.Join(vbTab, {"DT", name, "", "", "", CStr(qty), CStr(cnt), "True", "False", "ea", "", CStr(ucnv), CStr(CInt(qty)), ""})
     End Function
 
     ''' <summary>Puts the counted files and LStat.txt into the handheld folder's Exports, as its Send does.</summary>
-    Private Shared Function Handheld(ByVal part As QBAccountBase.QBBaseClass, ByVal files As Dictionary(Of String, String)) As IDisposable
+    Friend Shared Function Handheld(ByVal part As QBAccountBase.QBBaseClass, ByVal files As Dictionary(Of String, String)) As IDisposable
         Dim hh As String = NewFolder()
         Directory.CreateDirectory(Path.Combine(hh, "Exports"))
         For Each f As KeyValuePair(Of String, String) In files
@@ -24,11 +24,11 @@ Public Class HandheldTests
         Return Setting(part, "Handheld", "Path", hh)
     End Function
 
-    Private Shared Function Company() As XElement
+    Friend Shared Function Company() As XElement
         Return XElement.Load(Environment.GetEnvironmentVariable("QBFC_COMPANY_FILE"))
     End Function
 
-    Private Shared Function Post(ByVal w As MainWindow) As List(Of String)
+    Friend Shared Function Post(ByVal w As MainWindow) As List(Of String)
         Using d As New Dialogs
             w.Post()
             Return d.Seen
