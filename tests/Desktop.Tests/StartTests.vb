@@ -27,4 +27,25 @@ Public Class StartTests
             Assert.Equal({Globals.base.ProgramName & ": Error Reading the Company File:" & vbCrLf & "The company file has no HostRet."}, d.Seen)
         End Using
     End Sub
+
+    ''' <summary>Started through the copy of mono named like the program, a second copy ends at once.</summary>
+    <Fact>
+    Public Sub ASecondCopyExitsAtOnce()
+        WriteCompany(SampleCompany())
+        Dim bin As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "001_PurchaseOrderVerification", "src", "bin", "Debug", "net48"))
+        Dim start As New ProcessStartInfo(Path.Combine(bin, "PurchaseOrderVerification"), """" & Path.Combine(bin, "PurchaseOrderVerification.exe") & """") With {.UseShellExecute = False}
+        Dim first As Process = Process.Start(start)
+        Try
+            Threading.Thread.Sleep(4000)
+            Assert.False(first.HasExited)
+            Using second As Process = Process.Start(start)
+                Assert.True(second.WaitForExit(20000))
+                Assert.Equal(0, second.ExitCode)
+            End Using
+            Assert.False(first.HasExited)
+        Finally
+            If Not first.HasExited Then first.Kill()
+            first.Dispose()
+        End Try
+    End Sub
 End Class
