@@ -72,6 +72,19 @@ Public Module Desk
         Return p
     End Function
 
+    ''' <summary>
+    ''' Changes the company file as another program would; its time moves on by a second, so the
+    ''' stand-in sees the change even within the file system's time step.
+    ''' </summary>
+    Public Sub EditCompany(ByVal edit As Action(Of XElement))
+        Dim file As String = Environment.GetEnvironmentVariable("QBFC_COMPANY_FILE")
+        Dim before As Date = IO.File.GetLastWriteTimeUtc(file)
+        Dim x As XElement = XElement.Load(file)
+        edit(x)
+        x.Save(file)
+        IO.File.SetLastWriteTimeUtc(file, before.AddSeconds(1))
+    End Sub
+
     ''' <summary>A new empty folder.</summary>
     Public Function NewFolder() As String
         Dim p As String = Path.Combine(Path.GetTempPath(), "desktop-tests-" & Guid.NewGuid.ToString("N"))

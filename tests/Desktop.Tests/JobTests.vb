@@ -107,13 +107,10 @@ Public Class JobTests
         Dim part As New QBPurchaseOrder
         Dim w As MainWindow = Open(part)
         Try
-            Dim file As String = Environment.GetEnvironmentVariable("QBFC_COMPANY_FILE")
             AddHandler part.Controls.OfType(Of Label).First.TextChanged,
                 Sub(s, e)
                     If Not CType(s, Label).Text.StartsWith("Getting Detail for Purchase Orders") Then Exit Sub
-                    Dim x As XElement = XElement.Load(file)
-                    x.Elements("PurchaseOrderRet").First(Function(p) p.<TxnID>.Value = "PO-1").Remove()
-                    x.Save(file)
+                    EditCompany(Sub(x) x.Elements("PurchaseOrderRet").First(Function(p) p.<TxnID>.Value = "PO-1").Remove())
                 End Sub
             Using d As New Dialogs
                 w.LoadByDate(#11/15/2026#, #12/31/2026#)

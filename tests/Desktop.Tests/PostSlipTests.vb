@@ -40,10 +40,7 @@ Public Class PostSlipTests
             Using HandheldTests.Handheld(part, New Dictionary(Of String, String) From {{"T7.txt", HandheldTests.Counted("PO-1", "7", "Acme Supply", "Short", HandheldTests.DT("Widget", 6, 2))}})
                 w.ReceiveFromHandheld()
             End Using
-            Dim file As String = Environment.GetEnvironmentVariable("QBFC_COMPANY_FILE")
-            Dim co As XElement = XElement.Load(file)
-            co.<PurchaseOrderRet>.First.<PurchaseOrderLineRet>.Remove()
-            co.Save(file)
+            EditCompany(Sub(co) co.<PurchaseOrderRet>.First.<PurchaseOrderLineRet>.Remove())
             Assert.Contains("Item: Widget 2", HandheldTests.Post(w).Single)
             Assert.Equal({"Widget 2"}, Items(HandheldTests.Company().<ItemReceiptRet>.Single, "ItemLineRet"))
         Finally
