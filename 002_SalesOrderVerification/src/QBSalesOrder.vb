@@ -726,6 +726,7 @@ Public Class QBSalesOrder
         Dim s As Integer
 
         Dim IRD As New ILineDataTable
+        ItemTaxCode = Nothing : CustTaxCode = Nothing
 
         'Get Item Lines
         'Create Message Set Request Object

@@ -74,4 +74,37 @@ Public Class PostSlipTests
             Close(w)
         End Try
     End Sub
+
+    ''' <summary>A sales order without tax references posts without them after one with (they were kept from the order before).</summary>
+    <Fact>
+    Public Sub EachInvoiceTakesItsOwnOrdersTaxCodes()
+        Dim co As XElement = SampleCompany()
+        co.Add(<ItemSalesTaxRet><ListID>T1</ListID><FullName>State Tax</FullName></ItemSalesTaxRet>,
+               <SalesTaxCodeRet><ListID>T2</ListID><Name>Tax</Name></SalesTaxCodeRet>,
+               <SalesOrderRet><TxnID>SO-3</TxnID><TimeModified>2026-12-01T10:00:00</TimeModified><RefNumber>1003</RefNumber>
+                   <CustomerRef><ListID>C1</ListID><FullName>Bob's Shop</FullName></CustomerRef>
+                   <SalesOrderLineRet><TxnLineID>S10</TxnLineID><ItemRef><ListID>I2</ListID><FullName>Bolt</FullName></ItemRef><Quantity>5</Quantity></SalesOrderLineRet>
+               </SalesOrderRet>)
+        co.<SalesOrderRet>.First.Add(<ItemSalesTaxRef><ListID>T1</ListID></ItemSalesTaxRef>, <CustomerSalesTaxCodeRef><ListID>T2</ListID></CustomerSalesTaxCodeRef>)
+        Dim part As New QBSalesOrder
+        Dim w As MainWindow = Open(part, co)
+        Try
+            Using Setting(part, "Update", "TxnAccount", "Accounts Receivable")
+                w.LoadByRefN("1001", "1003")
+                For Each r As DataGridViewRow In w.Transactions.Rows
+                    r.Selected = True
+                Next
+                Using HandheldTests.Handheld(part, New Dictionary(Of String, String) From {
+                        {"T1001.txt", HandheldTests.Counted("SO-1", "1001", "Bob's Shop", "Short", HandheldTests.DT("Widget", 4, 1))},
+                        {"T1003.txt", HandheldTests.Counted("SO-3", "1003", "Bob's Shop", "Short", HandheldTests.DT("Bolt", 5, 5))}})
+                    w.ReceiveFromHandheld()
+                End Using
+                Assert.Empty(HandheldTests.Post(w))
+            End Using
+            Dim made As XElement() = HandheldTests.Company().<InvoiceRet>.Where(Function(i) i.<TxnID>.Value <> "IN-1").ToArray
+            Assert.Equal({"State Tax", Nothing}, made.Select(Function(i) i.<ItemSalesTaxRef>.<FullName>.Value))
+        Finally
+            Close(w)
+        End Try
+    End Sub
 End Class
