@@ -46,6 +46,21 @@ Public Class PostSlipTests
         Finally
             Close(w)
         End Try
+        Dim so As New QBSalesOrder
+        w = Open(so)
+        Try
+            Using Setting(so, "Update", "TxnAccount", "Accounts Receivable")
+                w.LoadByRefN("1001", "")
+                Using HandheldTests.Handheld(so, New Dictionary(Of String, String) From {{"T1001.txt", HandheldTests.Counted("SO-1", "1001", "Bob's Shop", "Short", HandheldTests.DT("Widget", 4, 1))}})
+                    w.ReceiveFromHandheld()
+                End Using
+                EditCompany(Sub(co) co.<SalesOrderRet>.First.Elements.Where(Function(x) x.Name.LocalName.StartsWith("SalesOrderLine")).Remove())
+                Assert.Contains("Item: Widget 1", HandheldTests.Post(w).Single)
+            End Using
+            Assert.Equal({"Widget 1"}, Items(HandheldTests.Company().<InvoiceRet>.Single(Function(i) i.<TxnID>.Value <> "IN-1"), "InvoiceLineRet"))
+        Finally
+            Close(w)
+        End Try
     End Sub
 
     ''' <summary>A sales order's counted group over-counts each component under its own name (the run name stayed the first's).</summary>
