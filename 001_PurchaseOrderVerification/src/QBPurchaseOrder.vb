@@ -845,7 +845,7 @@ Partial Public Class QBPurchaseOrder
                                     pQty = 1
                                 End Try
 
-                                GetLine(IRD, rows(st).TxnID, .PurchaseOrderLineRetList.GetAt(j), .ItemGroupRef.FullName.GetValue, pQty)
+                                GetLine(IRD, rows(st).TxnID, .PurchaseOrderLineRetList.GetAt(j), .ItemGroupRef.FullName.GetValue, If(CBool(GetProgKeyStr("Group", "False", "ItemFilters")), pQty, 0))
                             Next
                         End With
                     End If

@@ -756,7 +756,7 @@ Public Class QBSalesOrder
                     With ol.SalesOrderLineGroupRet
                         For s = 0 To .SalesOrderLineRetList.Count - 1
                             Try : m = .Quantity.GetValue : Catch ex As Exception : m = 1 : End Try
-                            GetLine(IRD, rows(st).TxnID, .SalesOrderLineRetList.GetAt(s), qbd.DiscountItems, .ItemGroupRef.FullName.GetValue, CDbl(m))
+                            GetLine(IRD, rows(st).TxnID, .SalesOrderLineRetList.GetAt(s), qbd.DiscountItems, .ItemGroupRef.FullName.GetValue, If(CBool(GetProgKeyStr("Group", False, "ItemFilters")), CDbl(m), 0))
                         Next
                     End With
                 End If

@@ -122,4 +122,38 @@ Public Class PostSlipTests
             Close(w)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Without whole groups, counts of a group's component items are posted as counted (they were
+    ''' multiplied by the component's quantity per group).
+    ''' </summary>
+    <Fact>
+    Public Sub ComponentCountsArePostedAsCounted()
+        Dim part As New QBPurchaseOrder
+        Dim w As MainWindow = Open(part)
+        Try
+            w.LoadByRefN("30", "")
+            Using HandheldTests.Handheld(part, New Dictionary(Of String, String) From {{"T30.txt", HandheldTests.Counted("PO-3", "30", "Acme Supply", "Received", HandheldTests.DT("Bolt", 20, 20))}})
+                w.ReceiveFromHandheld()
+            End Using
+            Assert.Empty(HandheldTests.Post(w))
+            Assert.Equal({"Bolt 8", "Bolt 12"}, Items(HandheldTests.Company().<ItemReceiptRet>.Single, "ItemLineRet"))
+        Finally
+            Close(w)
+        End Try
+        Dim so As New QBSalesOrder
+        w = Open(so)
+        Try
+            Using Setting(so, "Update", "TxnAccount", "Accounts Receivable")
+                w.LoadByRefN("1001", "")
+                Using HandheldTests.Handheld(so, New Dictionary(Of String, String) From {{"T1001.txt", HandheldTests.Counted("SO-1", "1001", "Bob's Shop", "Short", HandheldTests.DT("Bolt", 72, 72))}})
+                    w.ReceiveFromHandheld()
+                End Using
+                Assert.Empty(HandheldTests.Post(w))
+            End Using
+            Assert.Equal({"Bolt 48", "Bolt 24"}, Items(HandheldTests.Company().<InvoiceRet>.Single(Function(i) i.<TxnID>.Value <> "IN-1"), "InvoiceLineRet"))
+        Finally
+            Close(w)
+        End Try
+    End Sub
 End Class
