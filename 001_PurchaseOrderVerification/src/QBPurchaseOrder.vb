@@ -438,8 +438,8 @@ Partial Public Class QBPurchaseOrder
                     tr.LineQty += pqty / tr.Conversion
                     tr.PrevQty += rqty / tr.Conversion
                 Else
-                    tr.LineQty = tr.LineQty / conversion
-                    tr.PrevQty = tr.PrevQty / conversion
+                    tr.LineQty = (tr.LineQty * tr.Conversion + pqty) / conversion
+                    tr.PrevQty = (tr.PrevQty * tr.Conversion + rqty) / conversion
                     tr.Conversion = conversion
                     tr.Unit = unit
                 End If

@@ -370,8 +370,8 @@ Public Class QBSalesOrder
                     txn.LineQty += IQty / txn.Conversion
                     txn.PrevQty += Invoiced / txn.Conversion
                 Else
-                    txn.LineQty = txn.LineQty / iuc
-                    txn.PrevQty = txn.PrevQty / iuc
+                    txn.LineQty = (txn.LineQty * txn.Conversion + IQty) / iuc
+                    txn.PrevQty = (txn.PrevQty * txn.Conversion + Invoiced) / iuc
                     txn.Conversion = iuc
                     txn.Unit = iu
                 End If

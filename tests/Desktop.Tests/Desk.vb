@@ -138,6 +138,7 @@ Public Class Dialogs
     Public ReadOnly Seen As New List(Of String)
     Private WithEvents m_timer As New Timer With {.Interval = 50}
     Private ReadOnly m_closeMain As Boolean
+    Private ReadOnly m_handled As New HashSet(Of Form)
 
     Public Sub New(Optional ByVal closeMain As Boolean = False)
         m_closeMain = closeMain
@@ -146,6 +147,8 @@ Public Class Dialogs
 
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_timer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If m_handled.Contains(f) Then Continue For
+            m_handled.Add(f)
             If TypeOf f Is PrintPreviewWindow Then
                 Dim p As PrintPreviewWindow = CType(f, PrintPreviewWindow)
                 Seen.Add(p.PageImages.Count & " pages: " & String.Join(vbLf, p.Document.Pages.SelectMany(Function(l) l)))
@@ -160,6 +163,7 @@ Public Class Dialogs
             ElseIf m_closeMain AndAlso TypeOf f Is MainWindow Then
                 Seen.Add("main window: " & f.Text)
             Else
+                m_handled.Remove(f)
                 Continue For
             End If
             f.Close()

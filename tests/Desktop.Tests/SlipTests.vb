@@ -68,4 +68,39 @@ Public Class SlipTests
             Close(w)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A group listed again in a smaller unit is counted in that unit with both quantities (the
+    ''' earlier quantity was divided by the new ratio and the new one left out).
+    ''' </summary>
+    <Fact>
+    Public Sub AGroupListedAgainInASmallerUnitAddsBothQuantities()
+        Dim co As XElement = SampleCompany()
+        co.<PurchaseOrderRet>.Last.<PurchaseOrderLineGroupRet>.First.<UnitOfMeasure>.Value = "Case"
+        co.<PurchaseOrderRet>.Last.<PurchaseOrderLineGroupRet>.First.<Quantity>.Value = "24"
+        co.<SalesOrderRet>.First.Add(<SalesOrderLineGroupRet><TxnLineID>SG3</TxnLineID><ItemGroupRef><ListID>I4</ListID><FullName>Kit</FullName></ItemGroupRef><Quantity>6</Quantity><UnitOfMeasure>Each</UnitOfMeasure>
+                                         <SalesOrderLineRet><TxnLineID>S4</TxnLineID><ItemRef><ListID>I2</ListID><FullName>Bolt</FullName></ItemRef><Quantity>12</Quantity></SalesOrderLineRet></SalesOrderLineGroupRet>)
+        Dim part As New QBPurchaseOrder
+        Dim w As MainWindow = Open(part, co)
+        Try
+            Using Setting(part, "ItemFilters", "Group", "True")
+                w.LoadByRefN("30", "")
+            End Using
+            Dim kit As QBData.TxnLineRow = Rows(w, "Name = 'Kit'").Single
+            Assert.Equal({"27", "ea"}, {CStr(kit.LineQty), kit.Unit})
+        Finally
+            Close(w)
+        End Try
+        Dim so As New QBSalesOrder
+        w = Open(so, co)
+        Try
+            Using Setting(so, "ItemFilters", "Group", "True")
+                w.LoadByRefN("1001", "")
+            End Using
+            Dim kit As QBData.TxnLineRow = Rows(w, "Name = 'Kit'").Single
+            Assert.Equal({"42", "ea"}, {CStr(kit.LineQty), kit.Unit})
+        Finally
+            Close(w)
+        End Try
+    End Sub
 End Class
