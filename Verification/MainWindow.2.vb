@@ -130,7 +130,7 @@ Namespace Verification
                     Dim dest As String = Path.Combine(received, name)
                     If File.Exists(dest) Then File.Delete(dest)
                     File.Move(f, dest)
-                    If isStatus Then ReadStatuses(dest, statuses) Else ReadCounts(dest, statuses)
+                    If isStatus Then ReadStatuses(dest, statuses) Else ReadCounts(dest, statuses, Path.GetFileName(hh.TrimEnd(Path.DirectorySeparatorChar, "\"c)))
                 Next
             End If
             If statuses.Count = 0 Then
@@ -155,9 +155,10 @@ Namespace Verification
 
         ''' <summary>
         ''' A transaction file: its DT counts (in the DT's unit, times its conversion) replace the
-        ''' transaction's Update rows, its LI numbers its LineDetailData rows.
+        ''' transaction's Update rows, its LI numbers its LineDetailData rows; who, the handheld that
+        ''' counted, is its folder's name.
         ''' </summary>
-        Private Sub ReadCounts(ByVal file As String, ByVal statuses As Dictionary(Of String, String))
+        Private Sub ReadCounts(ByVal file As String, ByVal statuses As Dictionary(Of String, String), ByVal who As String)
             Dim recs() As String = IO.File.ReadAllText(file).Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
             If recs.Length = 0 Then Exit Sub
             Dim hd() As String = recs(0).Split(ControlChars.Tab)
@@ -188,6 +189,7 @@ Namespace Verification
                         u._Item = item
                         u.RefN = hd(2)
                         u.Entity = hd(3)
+                        u.Who = who
                         u.Qty = cnt
                         QBD.Update.Rows.Add(u)
                     Case "LI"
@@ -195,6 +197,7 @@ Namespace Verification
                         d.TxnID = txnID
                         d.RefN = hd(2)
                         d.Entity = hd(3)
+                        d("Who") = who
                         d("_Item") = item
                         d("Detail") = f(1)
                         d("Qty") = CDbl(f(2)) * ucnv

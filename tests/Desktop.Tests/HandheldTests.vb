@@ -95,7 +95,7 @@ Public Class HandheldTests
             End Using
             Assert.Empty(Post(w))
             Dim ir As XElement = Company().<ItemReceiptRet>.Single
-            Assert.Equal("Created By " & part.ProgramName, ir.<Memo>.Value)
+            Assert.StartsWith("Created By " & part.ProgramName & " Scan By: desktop-tests-", ir.<Memo>.Value)
             Assert.Equal({"2", "SN1, SN2"}, {ir.<ItemLineRet>(0).<Quantity>.Value, ir.<ItemLineRet>(1).<Desc>.Value})
             Assert.Equal("6", Company().<PurchaseOrderRet>.First.<PurchaseOrderLineRet>.First.<ReceivedQuantity>.Value)
             Assert.Equal(0, w.QBD.Update.Rows.Count)
