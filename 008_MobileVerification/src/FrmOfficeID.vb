@@ -93,7 +93,7 @@ Public Class FrmOfficeID
 
     Private Sub cred_PromptUserPwd(ByVal sender As Object, ByVal e As LitS3CF20.S3.PromptUserPwdEventArgs) Handles cred.PromptUserPwd
         e.User = Base.FTPUser
-        e.Pwd = Base.FTPUser
+        e.Pwd = Base.FTPPass
 
 
         e.Handled = True

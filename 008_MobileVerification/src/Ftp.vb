@@ -549,7 +549,7 @@ Public Class Ftp
         Err.Clear()
 
         ' The connection is direct: no proxy name and no bypass list.
-        hInet = InternetOpen("IxrorelFtpLib", INTERNET_OPEN_TYPE_DIRECT, Nothing, Nothing, 0)
+        hInet = InternetOpen("IxrorelFtpLib", INTERNET_OPEN_TYPE_DIRECT, String.Empty, String.Empty, 0)
 
         If Not isInternetOpen Then
             Throw New WindowsException()
