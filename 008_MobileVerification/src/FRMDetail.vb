@@ -234,7 +234,7 @@ Public Class FrmDetail
         End If
     End Sub
     Private Sub MuDone_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MuDone.Click
-        Close(CType(FormsType.DETAIL, FormsType), Nothing)
+        Close()
     End Sub
     Private Function GetUDScanQty() As Decimal
         If IsQty Then
@@ -298,7 +298,7 @@ Public Class FrmDetail
     End Sub
     Private Sub UpdateDetailCnt(ByVal [add] As Boolean)
         ' Example: total 7 and CNT 5 give diff 2, which is added as a scan. Total 3 and CNT 5 give
-        ' -2: RemoveScan receives 2, but the SR record carries -2.
+        ' -2: RemoveScan receives 2, and so does the SR record.
         Dim diff As Decimal = total - ir.CNT
         ir.CNT = total
         If diff >= 0 Then
@@ -310,7 +310,7 @@ Public Class FrmDetail
             End If
         Else
             Base.Data.DETAIL.RemoveScan(ir, -diff, Base.CurrentSite, Base.CurrentBin)
-            StateRemove(ir.NAME, diff)
+            StateRemove(ir.NAME, -diff)
         End If
     End Sub
     Private Sub StateAdd(ByVal name As String, ByVal qty As Decimal)
@@ -460,7 +460,7 @@ Public Class FrmDetail
         Try
             ' The log is appended to state.sav beside the executable.
             stream = New StreamWriter(Path.GetDirectoryName( _
-                System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase) & "\state.sav", True)
+                System.Reflection.Assembly.GetExecutingAssembly.Location) & "\state.sav", True)
             stream.Write(text)
         Catch ex As Exception
         Finally

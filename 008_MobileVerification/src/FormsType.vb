@@ -20,4 +20,7 @@ Public Enum FormsType
     List = 7
     ExChoose = 8
     OfficeID = 9
+    Back = 10
+    Retreat = Back
+    FrmDetail = Detail
 End Enum

@@ -91,7 +91,7 @@ Public Class FrmMain
 
     Private Shared Function StateExists() As Boolean
         Return File.Exists(Path.GetDirectoryName( _
-            System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase _
+            System.Reflection.Assembly.GetExecutingAssembly().Location _
         ) & "\state.sav")
     End Function
 
@@ -305,7 +305,7 @@ Public Class FrmMain
                                             MsgBoxStyle.YesNoCancel, "Unsaved work detected")
             If re = MsgBoxResult.No Then
                 File.Delete(Path.GetDirectoryName( _
-                    System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase _
+                    System.Reflection.Assembly.GetExecutingAssembly().Location _
                 ) & "\state.sav")
             End If
             Return re
@@ -317,7 +317,7 @@ Public Class FrmMain
         Try
             m_lasttxn = String.Empty
             StateReader = New StreamReader(Path.GetDirectoryName( _
-                System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase _
+                System.Reflection.Assembly.GetExecutingAssembly().Location _
             ) & "\state.sav")
             Dim str As String = StateReader.ReadLine
             Dim st() As String = Split(str, vbTab)

@@ -28,13 +28,13 @@ Public Class FrmRestore
     End Sub
 
     Private Sub MuRestore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MuRestore.Click
-        If LBFiles.SelectedValue Is Nothing Then
+        If LBFiles.SelectedItem Is Nothing Then
             Return
         End If
 
         Try
             ' Copy does not overwrite, so a file already in Exports throws; the error is ignored.
-            File.Copy(Path.Combine(ScanData.DataDir, LBFiles.SelectedValue.ToString()), Path.Combine(DirPath, LBFiles.SelectedValue.ToString()))
+            File.Copy(Path.Combine(ScanData.DataDir, LBFiles.SelectedItem.ToString()), Path.Combine(DirPath, LBFiles.SelectedItem.ToString()))
 
             ' Refreshes the list so the copied file drops out.
             Timer_Tick(sender, e)
@@ -94,6 +94,6 @@ Public Class FrmRestore
 
     Private Sub LBFiles_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LBFiles.SelectedValueChanged
         ' Restore is only offered while a file is selected.
-        MuRestore.Enabled = (LBFiles.SelectedValue IsNot Nothing)
+        MuRestore.Enabled = (LBFiles.SelectedItem IsNot Nothing)
     End Sub
 End Class

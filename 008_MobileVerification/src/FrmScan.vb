@@ -127,7 +127,7 @@ Public Class FrmScan
     Private Shared Sub WriteState(ByVal text As String)
         Dim objWriter As System.IO.StreamWriter = Nothing
         Try
-            objWriter = New System.IO.StreamWriter(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase) + "\state.sav", True)
+            objWriter = New System.IO.StreamWriter(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) + "\state.sav", True)
             objWriter.Write(text)
         Catch Ex As Exception
         Finally
@@ -518,7 +518,7 @@ Public Class FrmScan
             End If
             ' Deleting the file stops the next start from resuming this check. The path must match
             ' WriteState.
-            System.IO.File.Delete(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase) + "\state.sav")
+            System.IO.File.Delete(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) + "\state.sav")
             Close(FormsType.Back, Nothing)
         End If
     End Sub
@@ -532,7 +532,7 @@ Public Class FrmScan
             Base.StateReader.Close()
             Base.StateReader = Nothing
         End If
-        System.IO.File.Delete(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase) + "\state.sav")
+        System.IO.File.Delete(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) + "\state.sav")
         Close(FormsType.Back, Nothing)
     End Sub
 
@@ -877,7 +877,7 @@ Public Class FrmScan
     End Sub
 
     Private Shared Function StateExists() As Boolean
-        Return System.IO.File.Exists(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase) + "\state.sav")
+        Return System.IO.File.Exists(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) + "\state.sav")
     End Function
 
 End Class

@@ -297,7 +297,7 @@ Public Class FrmScanKeys
             ' Auto-prompt rows are never counted here; the form closes and the detail form handles
             ' them.
             If scanRow.isAutoPrompt Then
-                Me.Close(FormsType.Detail, New FrmDetail.DetailPrams(FormsType.Scan, scanRow))
+                Me.Close(FormsType.Detail, New FrmDetail.DetailPrams(FormsType.ScanKey, scanRow))
             Else
                 ' The running total on the DETAILTOTAL row and the per-site and per-bin record in
                 ' DETAIL are both updated with the same qty.

@@ -438,7 +438,7 @@ Partial Public Class ScanData
                 ' A row with an empty BIN is the site total. When there is none, the row in the
                 ' site's unassigned bin takes that role.
                 dtotal = FindByNAMESITEBIN(r.NAME, site, String.Empty)
-                If dtotal Is Nothing Then
+                If dtotal Is Nothing AndAlso ds.BINS.FindUnassigned(site) IsNot Nothing Then
                     dtotal = FindByNAMESITEBIN(r.NAME, site, ds.BINS.FindUnassigned(site).BIN)
                 End If
                 ' A row with empty SITE and BIN is the general total. Otherwise the unassigned bin

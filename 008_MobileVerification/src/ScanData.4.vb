@@ -18,6 +18,7 @@ Partial Public Class ScanData
             m_loading = True
             Try
                 CurRow = Me
+                m_litype = New LineItemDetailType(MODE)
                 ' A reload replaces the tables rather than appending to them. This also applies
                 ' when the file cannot be read: both tables are then left empty.
                 CType(Table.DataSet, ScanData).LINES.Rows.Clear()
@@ -699,7 +700,7 @@ Partial Public Class ScanData
         ''' </summary>
         Public Function GetSumQty()
             ' Sums over the table rows matching this line's NAME, SITE and BIN, not just this row.
-            Return CType(Table, LINESDataTable).GetSumQty(NAME, SITE, BIN)
+            Return CType(Table, LINESDataTable).SumQty(NAME, SITE, BIN)
         End Function
     End Class
     

@@ -393,10 +393,13 @@ Partial Public Class ScanData
     End Property
     Private Shared m_litype As LineItemDetailType
 
-    Public Shared ReadOnly Property CurRow() As TRANSRow
+    Public Shared Property CurRow() As TRANSRow
         Get
             Return m_cr
         End Get
+        Set(ByVal value As TRANSRow)
+            m_cr = value
+        End Set
     End Property
     Private Shared m_cr As TRANSRow = Nothing 'supports delete in closing LineType detail form
 

@@ -1,0 +1,87 @@
+Imports Mobile.Tests.MobileApp
+
+''' <summary>
+''' The slips mended in the handheld program, each through the job it stopped.
+''' </summary>
+Public Class SlipTests
+
+    ''' <summary>A DT line whose item takes serial numbers.</summary>
+    Private Shared Function SerialDT(ByVal name As String, ByVal bar As String, ByVal qty As Integer) As String
+        Return DT(name, bar, qty, 0).Replace(vbTab & "False" & vbTab & "False" & vbTab, vbTab & "True" & vbTab & "False" & vbTab)
+    End Function
+
+    Private Shared Sub GetTxn(ByVal mode As Integer, ByVal ParamArray lines() As String)
+        WriteTxn("Imports", "2001", mode, lines)
+        Click("BtGet")
+        Click("BtExit")
+    End Sub
+
+    Private Shared Sub SetValue(ByVal value As String)
+        CType(Member(Top, "TxtValue"), TextBox).Text = value
+    End Sub
+
+    <Fact>
+    Public Sub AnItemThatAsksForDetailReturnsToTheKeypadScreen()
+        Run(Sub()
+                Start()
+                GetTxn(5, SerialDT("A100", "111", 2))
+                Click("MuSettings")
+                CType(Member(Top, "ChScanKeys"), CheckBox).Checked = True
+                Click("BtSave")
+                Click("BtClose")
+                Click("BtScan")
+                Click("BtAdd")
+                Assert.IsType(Of FrmDetail)(Top)
+                SetValue("SN1")
+                Click("MuAdd")
+                Click("MuDone")
+                Assert.IsType(Of FrmScanKeys)(Top)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ACountInABinOfASiteWithoutAnUnassignedBinIsKept()
+        Run(Sub()
+                Start()
+                File.WriteAllText(Path.Combine(AppFile("Imports"), "SITES.txt"),
+                                  "S1" & vbTab & "Front" & vbCrLf & "B1" & vbTab & "S1" & vbTab & "Shelf 1" & vbCrLf & "B2" & vbTab & "S1" & vbTab & "Shelf 2" & vbCrLf)
+                GetTxn(0, DT("A100", "111", 2, 0, "S1", "B1"))
+                CType(Member(Top, "CmbSites"), ComboBox).SelectedIndex = 0
+                Assert.Equal("S1", Base.CurrentSite)
+                Click("BtScan")
+                If CType(Member(Top, "MuBinFilter"), MenuItem).Checked Then Click("MuBinFilter")
+                CType(Member(Top, "CmbBin"), ComboBox).SelectedIndex = 1
+                Assert.Equal("B2", Base.CurrentBin)
+                Click("BtAdd")
+                Click("BtDone")
+                Assert.IsType(Of FrmMain)(Top)
+                Assert.Contains(DataLines("T2001.txt"), Function(l) l.StartsWith(String.Join(vbTab, "DT", "A100", "111", "A100 item", "Shelf A100", "0", "1")) AndAlso l.EndsWith(vbTab & "B2"))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RecoveryAfterASerialNumberWasRemovedKeepsTheLowerCount()
+        Run(Sub()
+                Start()
+                GetTxn(5, SerialDT("A100", "111", 3))
+                Click("BtScan")
+                Click("BtAdd")
+                Assert.IsType(Of FrmDetail)(Top)
+                SetValue("SN1")
+                Click("MuAdd")
+                SetValue("SN2")
+                Click("MuAdd")
+                SetValue("SN2")
+                Click("MuRemove")
+                Answer("Yes")
+                Start(clean:=False)
+                Assert.IsType(Of FrmScan)(Top)
+                Click("BtDone")
+                Dim lines() As String = DataLines("T2001.txt")
+                Assert.StartsWith(String.Join(vbTab, "DT", "A100", "111", "A100 item", "Shelf A100", "3", "1"), lines(1))
+                Assert.Equal("LI" & vbTab & "SN1" & vbTab & "1", lines(2))
+                Assert.Equal(3, lines.Length)
+            End Sub)
+    End Sub
+
+End Class
