@@ -1,0 +1,116 @@
+Namespace Global.ScannerBase
+
+    ''' <summary>
+    ''' The barcode scanner as the screens use it: a screen arms it while it is shown and receives
+    ''' each barcode read through Scan.
+    ''' </summary>
+    Public Interface IScanner
+
+        Delegate Sub ScanEventHandler(ByVal source As Object, ByVal e As ScanEventArgs)
+
+        Class ScanEventArgs
+            Inherits EventArgs
+
+            Private ReadOnly m_scan As String
+
+            Public Sub New(ByVal scan As String)
+                m_scan = scan
+            End Sub
+
+            ''' <summary>The text of the barcode read.</summary>
+            Public ReadOnly Property Scan() As String
+                Get
+                    Return m_scan
+                End Get
+            End Property
+        End Class
+
+        Event Scan As ScanEventHandler
+
+        ReadOnly Property IsScanner() As Boolean
+
+        Property Enabled(ByVal form As Form) As Boolean
+
+        ReadOnly Property SerialNumber() As String
+
+    End Interface
+
+    ''' <summary>
+    ''' The handheld's scanner: one decoding control. Enabled(form) arms it for that form, where
+    ''' the trigger key (Pause, a key the forms do not otherwise use) reads a barcode; each barcode
+    ''' decoded raises Scan with its text.
+    ''' </summary>
+    Public Class DeviceScanner
+        Implements IScanner
+
+        Public Const TriggerKey As Keys = Keys.Pause
+
+        ''' <summary>The decoding control with the message window its creator is to give it.</summary>
+        Private Class Decoder
+            Inherits LANLETIX.DataCollection.PDTDecoding.DecodeControl
+
+            Public Sub New()
+                decodeWin = New LANLETIX.DataCollection.LocalMsgWindow(Me)
+            End Sub
+        End Class
+
+        Private ReadOnly m_decoder As Decoder
+        Private ReadOnly m_armed As New List(Of Form)
+
+        Public Event Scan As IScanner.ScanEventHandler Implements IScanner.Scan
+
+        ''' <summary>Connects the decoder; when it does not connect there is no scanner.</summary>
+        Public Sub New()
+            Try
+                m_decoder = New Decoder
+                m_decoder.AutoLEDs = True
+                AddHandler m_decoder.DecodeEvent, AddressOf Decoded
+            Catch ex As LANLETIX.DataCollection.Decoding.DecodeException
+                m_decoder = Nothing
+            End Try
+        End Sub
+
+        Public ReadOnly Property IsScanner() As Boolean Implements IScanner.IsScanner
+            Get
+                Return m_decoder IsNot Nothing
+            End Get
+        End Property
+
+        Public Property Enabled(ByVal form As Form) As Boolean Implements IScanner.Enabled
+            Get
+                Return m_armed.Contains(form)
+            End Get
+            Set(ByVal value As Boolean)
+                If value = m_armed.Contains(form) Then Return
+                If value Then
+                    m_armed.Add(form)
+                    AddHandler form.KeyDown, AddressOf TriggerDown
+                Else
+                    m_armed.Remove(form)
+                    RemoveHandler form.KeyDown, AddressOf TriggerDown
+                End If
+                m_decoder.AutoScan = m_armed.Count > 0
+            End Set
+        End Property
+
+        Public ReadOnly Property SerialNumber() As String Implements IScanner.SerialNumber
+            Get
+                Return LANLETIX.DataCollection.PDTDevice.UtilMethods.SerialNumber()
+            End Get
+        End Property
+
+        Private Sub TriggerDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+            If e.KeyCode = TriggerKey Then
+                e.Handled = True
+                m_decoder.ScanBarcode()
+            End If
+        End Sub
+
+        Private Sub Decoded(ByVal sender As Object, ByVal e As LANLETIX.DataCollection.Decoding.DecodeEventArgs)
+            If e.DecodeMsg.rResult = LANLETIX.DataCollection.Decoding.Result.RESULT_SUCCESS Then
+                RaiseEvent Scan(Me, New IScanner.ScanEventArgs(e.DecodeMsg.pchMessage))
+            End If
+        End Sub
+    End Class
+
+End Namespace
