@@ -124,7 +124,7 @@ Public Class FrmScan
     ''' Appends to state.sav next to the executable. Any failure to open or write is caught here and
     ''' never reaches the caller.
     ''' </summary>
-    Private Shared Sub WriteState(ByVal text As String)
+    Friend Shared Sub WriteState(ByVal text As String)
         Dim objWriter As System.IO.StreamWriter = Nothing
         Try
             objWriter = New System.IO.StreamWriter(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) + "\state.sav", True)
@@ -214,9 +214,10 @@ Public Class FrmScan
         ' Replay runs last so it applies to the loaded rows. It also runs after the first CurRow
         ' is chosen.
         StateInit()
+        Me.Refresh()
     End Sub
 
-    Private Sub StateInit()
+    Friend Shared Sub StateInit()
         ' No reader means no saved file to resume. The TX header is written once per session and
         ' carries no leading newline, because every later record begins with one.
         If Base.StateReader Is Nothing Then
@@ -362,7 +363,6 @@ Public Class FrmScan
                 Base.StateReader = Nothing
             End If
         End Try
-        Me.Refresh()
     End Sub
 
     Private Property MuDetailVisible() As Boolean

@@ -195,6 +195,7 @@ Public Class FrmScanKeys
         Else
             CurRow = Nothing
         End If
+        FrmScan.StateInit()
     End Sub
     Private Property MuDetailVisible() As Boolean
         Get
@@ -304,6 +305,7 @@ Public Class FrmScanKeys
                 scanRow.CNT += qty
 
                 Data.DETAIL.AddScan(scanRow, qty, CurrentSite, CurrentBin)
+                FrmScan.WriteState(vbNewLine & "SC" & vbTab & scanRow.NAME & vbTab & qty & vbTab & CurrentSite & vbTab & CurrentBin)
                 ' An over-count only warns; the count has already been stored.
                 If scanRow.CNT > scanRow.QTY Then
                     MsgBox("Qty is Over", MsgBoxStyle.Information, "Scan")
@@ -347,6 +349,7 @@ Public Class FrmScanKeys
     Private Sub BtClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtClear.Click
         If CurRow IsNot Nothing Then
             CurRow.ClearCount(CurrentSite, CurrentBin)
+            FrmScan.WriteState(vbNewLine & "CL" & vbTab & CurRow.NAME & vbTab & CurrentSite & vbTab & CurrentBin)
             ' Reassigning reruns the setter so the labels and Detail menu reflect the cleared
             ' count.
             CurRow = CurRow
@@ -357,6 +360,7 @@ Public Class FrmScanKeys
     Private Sub BtCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtCancel.Click
         If MsgBox("Any Changes May Be Lost." & ControlChars.CrLf & ControlChars.CrLf & _
         "Are You Sure?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            StateEnd()
             Me.Close(FormsType.Retreat, Nothing)
         End If
     End Sub
@@ -364,7 +368,20 @@ Public Class FrmScanKeys
     Private Sub BtDone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtDone.Click
         ' Done saves before closing, while Cancel closes without saving.
         ScanData.CurRow.SaveFile()
+        StateEnd()
         Me.Close(FormsType.Retreat, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' The count is saved or dropped: the journal that FrmScan.StateInit began or replayed ends.
+    ''' </summary>
+    Private Sub StateEnd()
+        Base.StateInProgress = False
+        If Base.StateReader IsNot Nothing Then
+            Base.StateReader.Close()
+            Base.StateReader = Nothing
+        End If
+        IO.File.Delete(IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location) & "\state.sav")
     End Sub
 
 

@@ -84,4 +84,27 @@ Public Class SlipTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub AKeypadCountIsRecoveredAfterAKill()
+        Run(Sub()
+                Start()
+                GetTxn(0, DT("A100", "111", 2, 0), DT("B200", "222", 1, 0))
+                Click("MuSettings")
+                CType(Member(Top, "ChScanKeys"), CheckBox).Checked = True
+                Click("BtSave")
+                Click("BtClose")
+                Click("BtScan")
+                Click("Bt2")
+                Click("BtAdd")
+                Answer("Yes")
+                Start(clean:=False)
+                Assert.IsType(Of FrmScanKeys)(Top)
+                Click("BtDone")
+                Assert.StartsWith(String.Join(vbTab, "DT", "A100", "111", "A100 item", "Shelf A100", "2", "2"), DataLines("T2001.txt")(1))
+                Assert.False(File.Exists(AppFile("state.sav")))
+                Start(clean:=False)
+                Assert.Empty(Boxes)
+            End Sub)
+    End Sub
+
 End Class
