@@ -49,6 +49,8 @@ Public Class JobTests
                                     End Sub
                 tm.Start()
                 Base.Main()
+                tm.Stop()
+                Assert.True(seen IsNot Nothing, "Main ended at once: another copy of the program holds its mutex")
                 Assert.Equal("Get Invoices", seen)
                 Assert.Null(Top)
                 Assert.Equal({"Exiting: Are You Sure? -> No", "Exiting: Are You Sure? -> Yes"}, Boxes)
