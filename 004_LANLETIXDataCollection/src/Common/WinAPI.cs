@@ -18,14 +18,9 @@ namespace LANLETIX.DataCollection
         }
 
         /// <summary>Hot-key modifiers; MOD_KEYUP asks for a message on release too.</summary>
-        [Flags]
         public enum HotkeyMod
         {
             MOD_NONE = 0x0000,
-            MOD_ALT = 0x0001,
-            MOD_CONTROL = 0x0002,
-            MOD_SHIFT = 0x0004,
-            MOD_WIN = 0x0008,
             MOD_KEYUP = 0x1000,
         }
 

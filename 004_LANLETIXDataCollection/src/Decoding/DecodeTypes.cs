@@ -41,7 +41,6 @@ namespace LANLETIX.DataCollection.Decoding
     /// <summary>Which speaker sounds the result of a scan.</summary>
     public enum AudioDevice
     {
-        SND_NONE = 0,
         SND_STANDARD = 1,
         SND_FRONT_SPEAKER = 2,
         SND_STD_AND_FRONT = 3,
