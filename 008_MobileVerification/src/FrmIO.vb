@@ -666,9 +666,8 @@ Public Class FrmIO
     Private Sub PrepareExports()
         Dim otxt As New System.Text.StringBuilder
         For Each Row As ScanData.TRANSRow In Data.TRANS.Rows
-            ' File.Copy does not overwrite. A copy already in Exports throws, which ends the loop
-            ' and skips LStat.txt, and Init's Try swallows the error.
-            System.IO.File.Copy(Row.FILENAME, System.IO.Path.Combine(DirPath, System.IO.Path.GetFileName(Row.FILENAME)))
+            ' A copy still in Exports, from a Send that was left without Done, is replaced.
+            System.IO.File.Copy(Row.FILENAME, System.IO.Path.Combine(DirPath, System.IO.Path.GetFileName(Row.FILENAME)), True)
             otxt.Append(Row.TXNID)
             otxt.Append(vbTab)
             otxt.Append(Row.STATUS)

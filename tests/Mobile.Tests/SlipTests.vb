@@ -107,4 +107,19 @@ Public Class SlipTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub SendAfterASendLeftWithoutDoneStillWritesLStat()
+        Run(Sub()
+                Start()
+                GetTxn(0, DT("A100", "111", 2, 0))
+                Click("BtSend")
+                GetType(Form).GetMethod("Close").Invoke(Top, Nothing)
+                Application.DoEvents()
+                Assert.IsType(Of FrmMain)(Top)
+                File.Delete(Path.Combine(AppFile("Exports"), "LStat.txt"))
+                Click("BtSend")
+                Assert.True(File.Exists(Path.Combine(AppFile("Exports"), "LStat.txt")))
+            End Sub)
+    End Sub
+
 End Class
