@@ -1,12 +1,9 @@
 ' Stand-in for QuickBooks' QBFC 10 interop: the response objects, built from the company file's elements.
 Namespace Interop.QBFC10
 
-#Region "Purchase orders"
-    Public Class IPurchaseOrderRetList
-        Inherits QBList(Of IPurchaseOrderRet)
-    End Class
-
-    Public Class IPurchaseOrderRet
+#Region "Members the transactions and their lines share"
+    ''' <summary>The members every purchase order, sales order and invoice answers with.</summary>
+    Public MustInherit Class QBTxnRet
         Inherits QBRet
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
@@ -14,18 +11,78 @@ Namespace Interop.QBFC10
         Public ReadOnly Property TxnID As IQBIDType = Id("TxnID")
         Public ReadOnly Property TimeModified As IQBDateTimeType = Time("TimeModified")
         Public ReadOnly Property RefNumber As IQBStringType = Str("RefNumber")
-        Public ReadOnly Property VendorRef As IQBBaseRef = Ref("VendorRef")
         Public ReadOnly Property ClassRef As IQBBaseRef = Ref("ClassRef")
-        Public ReadOnly Property ExpectedDate As IQBDateType = Day("ExpectedDate")
         Public ReadOnly Property DueDate As IQBDateType = Day("DueDate")
-        Public ReadOnly Property VendorAddress As IAddress = Addr("VendorAddress")
         Public ReadOnly Property ShipAddress As IAddress = Addr("ShipAddress")
         Public ReadOnly Property ShipMethodRef As IQBBaseRef = Ref("ShipMethodRef")
         Public ReadOnly Property Memo As IQBStringType = Str("Memo")
-        Public ReadOnly Property VendorMsg As IQBStringType = Str("VendorMsg")
         Public ReadOnly Property IsToBePrinted As IQBBoolType = Bool("IsToBePrinted")
-        Public ReadOnly Property IsManuallyClosed As IQBBoolType = Bool("IsManuallyClosed")
         Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
+    End Class
+
+    ''' <summary>The members a sales order and an invoice share: the customer's side.</summary>
+    Public MustInherit Class QBCustomerTxnRet
+        Inherits QBTxnRet
+        Friend Sub New(ByVal e As XElement)
+            MyBase.New(e)
+        End Sub
+        Public ReadOnly Property CustomerRef As IQBBaseRef = Ref("CustomerRef")
+        Public ReadOnly Property ShipDate As IQBDateType = Day("ShipDate")
+        Public ReadOnly Property BillAddress As IAddress = Addr("BillAddress")
+        Public ReadOnly Property PONumber As IQBStringType = Str("PONumber")
+        Public ReadOnly Property CustomerMsgRef As IQBBaseRef = Ref("CustomerMsgRef")
+    End Class
+
+    ''' <summary>The members every line and group line answers with.</summary>
+    Public MustInherit Class QBLineRet
+        Inherits QBRet
+        Friend Sub New(ByVal e As XElement)
+            MyBase.New(e)
+        End Sub
+        Public ReadOnly Property TxnLineID As IQBIDType = Id("TxnLineID")
+        Public ReadOnly Property Desc As IQBStringType = Str("Desc")
+        Public ReadOnly Property Quantity As IQBQuanType = Quan("Quantity")
+        Public ReadOnly Property UnitOfMeasure As IQBStringType = Str("UnitOfMeasure")
+        Public ReadOnly Property OverrideUOMSetRef As IQBBaseRef = Ref("OverrideUOMSetRef")
+        Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
+    End Class
+
+    ''' <summary>A plain line: an item and its amount.</summary>
+    Public MustInherit Class QBItemLineRet
+        Inherits QBLineRet
+        Friend Sub New(ByVal e As XElement)
+            MyBase.New(e)
+        End Sub
+        Public ReadOnly Property ItemRef As IQBBaseRef = Ref("ItemRef")
+        Public ReadOnly Property Amount As IQBAmountType = Amt("Amount")
+    End Class
+
+    ''' <summary>A group line: a group item and the total of its lines.</summary>
+    Public MustInherit Class QBLineGroupRet
+        Inherits QBLineRet
+        Friend Sub New(ByVal e As XElement)
+            MyBase.New(e)
+        End Sub
+        Public ReadOnly Property ItemGroupRef As IQBBaseRef = Ref("ItemGroupRef")
+        Public ReadOnly Property TotalAmount As IQBAmountType = Amt("TotalAmount")
+    End Class
+#End Region
+
+#Region "Purchase orders"
+    Public Class IPurchaseOrderRetList
+        Inherits QBList(Of IPurchaseOrderRet)
+    End Class
+
+    Public Class IPurchaseOrderRet
+        Inherits QBTxnRet
+        Friend Sub New(ByVal e As XElement)
+            MyBase.New(e)
+        End Sub
+        Public ReadOnly Property VendorRef As IQBBaseRef = Ref("VendorRef")
+        Public ReadOnly Property ExpectedDate As IQBDateType = Day("ExpectedDate")
+        Public ReadOnly Property VendorAddress As IAddress = Addr("VendorAddress")
+        Public ReadOnly Property VendorMsg As IQBStringType = Str("VendorMsg")
+        Public ReadOnly Property IsManuallyClosed As IQBBoolType = Bool("IsManuallyClosed")
         Public ReadOnly Property ORPurchaseOrderLineRetList As IORPurchaseOrderLineRetList =
             Lst(Of IORPurchaseOrderLineRetList, IORPurchaseOrderLineRet)(Function(x) If(QBCompany.IsLine(x), New IORPurchaseOrderLineRet(x), Nothing))
     End Class
@@ -44,20 +101,12 @@ Namespace Interop.QBFC10
     End Class
 
     Public Class IPurchaseOrderLineRet
-        Inherits QBRet
+        Inherits QBItemLineRet
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property TxnLineID As IQBIDType = Id("TxnLineID")
-        Public ReadOnly Property ItemRef As IQBBaseRef = Ref("ItemRef")
-        Public ReadOnly Property Desc As IQBStringType = Str("Desc")
-        Public ReadOnly Property Quantity As IQBQuanType = Quan("Quantity")
-        Public ReadOnly Property UnitOfMeasure As IQBStringType = Str("UnitOfMeasure")
-        Public ReadOnly Property OverrideUOMSetRef As IQBBaseRef = Ref("OverrideUOMSetRef")
-        Public ReadOnly Property Amount As IQBAmountType = Amt("Amount")
         Public ReadOnly Property ReceivedQuantity As IQBQuanType = Quan("ReceivedQuantity")
         Public ReadOnly Property IsManuallyClosed As IQBBoolType = Bool("IsManuallyClosed")
-        Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
     End Class
 
     Public Class IPurchaseOrderLineRetList
@@ -65,18 +114,10 @@ Namespace Interop.QBFC10
     End Class
 
     Public Class IPurchaseOrderLineGroupRet
-        Inherits QBRet
+        Inherits QBLineGroupRet
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property TxnLineID As IQBIDType = Id("TxnLineID")
-        Public ReadOnly Property ItemGroupRef As IQBBaseRef = Ref("ItemGroupRef")
-        Public ReadOnly Property Desc As IQBStringType = Str("Desc")
-        Public ReadOnly Property Quantity As IQBQuanType = Quan("Quantity")
-        Public ReadOnly Property UnitOfMeasure As IQBStringType = Str("UnitOfMeasure")
-        Public ReadOnly Property OverrideUOMSetRef As IQBBaseRef = Ref("OverrideUOMSetRef")
-        Public ReadOnly Property TotalAmount As IQBAmountType = Amt("TotalAmount")
-        Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
         Public ReadOnly Property PurchaseOrderLineRetList As IPurchaseOrderLineRetList =
             Lst(Of IPurchaseOrderLineRetList, IPurchaseOrderLineRet)(Function(x) If(QBCompany.IsLine(x), New IPurchaseOrderLineRet(x), Nothing))
     End Class
@@ -88,28 +129,13 @@ Namespace Interop.QBFC10
     End Class
 
     Public Class ISalesOrderRet
-        Inherits QBRet
+        Inherits QBCustomerTxnRet
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property TxnID As IQBIDType = Id("TxnID")
-        Public ReadOnly Property TimeModified As IQBDateTimeType = Time("TimeModified")
-        Public ReadOnly Property RefNumber As IQBStringType = Str("RefNumber")
-        Public ReadOnly Property CustomerRef As IQBBaseRef = Ref("CustomerRef")
-        Public ReadOnly Property ClassRef As IQBBaseRef = Ref("ClassRef")
-        Public ReadOnly Property ShipDate As IQBDateType = Day("ShipDate")
-        Public ReadOnly Property DueDate As IQBDateType = Day("DueDate")
-        Public ReadOnly Property BillAddress As IAddress = Addr("BillAddress")
-        Public ReadOnly Property ShipAddress As IAddress = Addr("ShipAddress")
-        Public ReadOnly Property ShipMethodRef As IQBBaseRef = Ref("ShipMethodRef")
-        Public ReadOnly Property PONumber As IQBStringType = Str("PONumber")
-        Public ReadOnly Property Memo As IQBStringType = Str("Memo")
-        Public ReadOnly Property CustomerMsgRef As IQBBaseRef = Ref("CustomerMsgRef")
-        Public ReadOnly Property IsToBePrinted As IQBBoolType = Bool("IsToBePrinted")
         Public ReadOnly Property IsManuallyClosed As IQBBoolType = Bool("IsManuallyClosed")
         Public ReadOnly Property ItemSalesTaxRef As IQBBaseRef = Ref("ItemSalesTaxRef")
         Public ReadOnly Property CustomerSalesTaxCodeRef As IQBBaseRef = Ref("CustomerSalesTaxCodeRef")
-        Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
         Public ReadOnly Property ORSalesOrderLineRetList As IORSalesOrderLineRetList =
             Lst(Of IORSalesOrderLineRetList, IORSalesOrderLineRet)(Function(x) If(QBCompany.IsLine(x), New IORSalesOrderLineRet(x), Nothing))
     End Class
@@ -127,20 +153,12 @@ Namespace Interop.QBFC10
     End Class
 
     Public Class ISalesOrderLineRet
-        Inherits QBRet
+        Inherits QBItemLineRet
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property TxnLineID As IQBIDType = Id("TxnLineID")
-        Public ReadOnly Property ItemRef As IQBBaseRef = Ref("ItemRef")
-        Public ReadOnly Property Desc As IQBStringType = Str("Desc")
-        Public ReadOnly Property Quantity As IQBQuanType = Quan("Quantity")
-        Public ReadOnly Property UnitOfMeasure As IQBStringType = Str("UnitOfMeasure")
-        Public ReadOnly Property OverrideUOMSetRef As IQBBaseRef = Ref("OverrideUOMSetRef")
-        Public ReadOnly Property Amount As IQBAmountType = Amt("Amount")
         Public ReadOnly Property Invoiced As IQBQuanType = Quan("Invoiced")
         Public ReadOnly Property IsManuallyClosed As IQBBoolType = Bool("IsManuallyClosed")
-        Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
     End Class
 
     Public Class ISalesOrderLineRetList
@@ -148,18 +166,10 @@ Namespace Interop.QBFC10
     End Class
 
     Public Class ISalesOrderLineGroupRet
-        Inherits QBRet
+        Inherits QBLineGroupRet
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property TxnLineID As IQBIDType = Id("TxnLineID")
-        Public ReadOnly Property ItemGroupRef As IQBBaseRef = Ref("ItemGroupRef")
-        Public ReadOnly Property Desc As IQBStringType = Str("Desc")
-        Public ReadOnly Property Quantity As IQBQuanType = Quan("Quantity")
-        Public ReadOnly Property UnitOfMeasure As IQBStringType = Str("UnitOfMeasure")
-        Public ReadOnly Property OverrideUOMSetRef As IQBBaseRef = Ref("OverrideUOMSetRef")
-        Public ReadOnly Property TotalAmount As IQBAmountType = Amt("TotalAmount")
-        Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
         Public ReadOnly Property SalesOrderLineRetList As ISalesOrderLineRetList =
             Lst(Of ISalesOrderLineRetList, ISalesOrderLineRet)(Function(x) If(QBCompany.IsLine(x), New ISalesOrderLineRet(x), Nothing))
     End Class
@@ -171,25 +181,10 @@ Namespace Interop.QBFC10
     End Class
 
     Public Class IInvoiceRet
-        Inherits QBRet
+        Inherits QBCustomerTxnRet
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property TxnID As IQBIDType = Id("TxnID")
-        Public ReadOnly Property TimeModified As IQBDateTimeType = Time("TimeModified")
-        Public ReadOnly Property RefNumber As IQBStringType = Str("RefNumber")
-        Public ReadOnly Property CustomerRef As IQBBaseRef = Ref("CustomerRef")
-        Public ReadOnly Property ClassRef As IQBBaseRef = Ref("ClassRef")
-        Public ReadOnly Property ShipDate As IQBDateType = Day("ShipDate")
-        Public ReadOnly Property DueDate As IQBDateType = Day("DueDate")
-        Public ReadOnly Property BillAddress As IAddress = Addr("BillAddress")
-        Public ReadOnly Property ShipAddress As IAddress = Addr("ShipAddress")
-        Public ReadOnly Property ShipMethodRef As IQBBaseRef = Ref("ShipMethodRef")
-        Public ReadOnly Property PONumber As IQBStringType = Str("PONumber")
-        Public ReadOnly Property Memo As IQBStringType = Str("Memo")
-        Public ReadOnly Property CustomerMsgRef As IQBBaseRef = Ref("CustomerMsgRef")
-        Public ReadOnly Property IsToBePrinted As IQBBoolType = Bool("IsToBePrinted")
-        Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
         Public ReadOnly Property ORInvoiceLineRetList As IORInvoiceLineRetList =
             Lst(Of IORInvoiceLineRetList, IORInvoiceLineRet)(Function(x) If(QBCompany.IsLine(x), New IORInvoiceLineRet(x), Nothing))
     End Class
@@ -207,18 +202,10 @@ Namespace Interop.QBFC10
     End Class
 
     Public Class IInvoiceLineRet
-        Inherits QBRet
+        Inherits QBItemLineRet
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property TxnLineID As IQBIDType = Id("TxnLineID")
-        Public ReadOnly Property ItemRef As IQBBaseRef = Ref("ItemRef")
-        Public ReadOnly Property Desc As IQBStringType = Str("Desc")
-        Public ReadOnly Property Quantity As IQBQuanType = Quan("Quantity")
-        Public ReadOnly Property UnitOfMeasure As IQBStringType = Str("UnitOfMeasure")
-        Public ReadOnly Property OverrideUOMSetRef As IQBBaseRef = Ref("OverrideUOMSetRef")
-        Public ReadOnly Property Amount As IQBAmountType = Amt("Amount")
-        Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
     End Class
 
     Public Class IInvoiceLineRetList
@@ -226,18 +213,10 @@ Namespace Interop.QBFC10
     End Class
 
     Public Class IInvoiceLineGroupRet
-        Inherits QBRet
+        Inherits QBLineGroupRet
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property TxnLineID As IQBIDType = Id("TxnLineID")
-        Public ReadOnly Property ItemGroupRef As IQBBaseRef = Ref("ItemGroupRef")
-        Public ReadOnly Property Desc As IQBStringType = Str("Desc")
-        Public ReadOnly Property Quantity As IQBQuanType = Quan("Quantity")
-        Public ReadOnly Property UnitOfMeasure As IQBStringType = Str("UnitOfMeasure")
-        Public ReadOnly Property OverrideUOMSetRef As IQBBaseRef = Ref("OverrideUOMSetRef")
-        Public ReadOnly Property TotalAmount As IQBAmountType = Amt("TotalAmount")
-        Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
         Public ReadOnly Property InvoiceLineRetList As IInvoiceLineRetList =
             Lst(Of IInvoiceLineRetList, IInvoiceLineRet)(Function(x) If(QBCompany.IsLine(x), New IInvoiceLineRet(x), Nothing))
     End Class
