@@ -103,102 +103,82 @@ Namespace Interop.QBFC10
 #End Region
 
 #Region "Transaction queries"
-    ''' <summary>
-    ''' A purchase order, sales order or invoice query. A TxnID list answers in its order and gives
-    ''' status 500 naming the first TxnID that is not in the file; otherwise the ref-number list,
-    ''' the modified-date range and the ref-number range select. Lines come only with
-    ''' IncludeLineItems, custom fields only for the owners in OwnerIDList.
-    ''' </summary>
-    Public MustInherit Class QBTxnQuery
+    ''' <summary>A query that answers with a list L of the entries found, each made an R and shaped as the request asks.</summary>
+    Public MustInherit Class QBQuery(Of L As {QBList(Of R), New}, R)
         Inherits QBRequest
         Public ReadOnly Property IncludeRetElementList As New IBSTRList
         Public ReadOnly Property OwnerIDList As New IBSTRList
+        Private ReadOnly m_make As Func(Of XElement, R)
+        Friend Sub New(ByVal make As Func(Of XElement, R))
+            m_make = make
+        End Sub
+        Friend Function Answer(ByVal c As QBCompany, ByVal found As List(Of XElement), ByVal withLines As Boolean) As IResponse
+            If found.Count = 0 Then Return IResponse.NoRecords()
+            Dim list As New L
+            list.Items.AddRange(found.Select(Function(x) m_make(c.Shape(x, IncludeRetElementList, OwnerIDList, withLines))))
+            Return IResponse.Ok(list)
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' A purchase order, sales order or invoice query of the company file's elements named kind.
+    ''' A TxnID list answers in its order and gives status 500 naming the first TxnID that is not
+    ''' in the file; otherwise the ref-number list, the modified-date range and the ref-number range
+    ''' select. Lines come only with IncludeLineItems, custom fields only for the owners in OwnerIDList.
+    ''' </summary>
+    Public MustInherit Class QBTxnQuery(Of Q As {QBORTxnQuery, New}, L As {QBList(Of R), New}, R)
+        Inherits QBQuery(Of L, R)
         Public ReadOnly Property IncludeLineItems As New IQBBoolType
-        Friend MustOverride ReadOnly Property Query As QBORTxnQuery
-        Friend MustOverride ReadOnly Property Kind As String
-        Friend MustOverride Function MakeList(ByVal found As IEnumerable(Of XElement)) As Object
+        Friend ReadOnly Query As New Q
+        Private ReadOnly m_kind As String
+        Friend Sub New(ByVal kind As String, ByVal make As Func(Of XElement, R))
+            MyBase.New(make)
+            m_kind = kind
+        End Sub
 
         Friend Overrides Function Run(ByVal c As QBCompany) As IResponse
-            Dim q As QBORTxnQuery = Query
+            Dim o As QBORTxnQuery = Query
             Dim found As New List(Of XElement)
-            If q.TxnIDList.Count > 0 Then
-                For Each id As String In q.TxnIDList.Items
-                    Dim x As XElement = c.FindTxn(Kind, id)
+            If o.TxnIDList.Count > 0 Then
+                For Each id As String In o.TxnIDList.Items
+                    Dim x As XElement = c.FindTxn(m_kind, id)
                     If x Is Nothing Then Return IResponse.NotFound(id)
                     found.Add(x)
                 Next
             Else
-                For Each x As XElement In c.Root.Elements(Kind)
-                    If q.RefNumberList.Count > 0 AndAlso Not q.RefNumberList.Items.Any(Function(s) String.Equals(s, QBXml.Text(x, "RefNumber"), StringComparison.OrdinalIgnoreCase)) Then Continue For
-                    If Not q.Filter.ORDateRangeFilter.ModifiedDateRangeFilter.Accepts(x) Then Continue For
-                    If Not q.Filter.ORRefNumberFilter.RefNumberRangeFilter.Accepts(x) Then Continue For
+                For Each x As XElement In c.Root.Elements(m_kind)
+                    If o.RefNumberList.Count > 0 AndAlso Not o.RefNumberList.Items.Any(Function(s) String.Equals(s, QBXml.Text(x, "RefNumber"), StringComparison.OrdinalIgnoreCase)) Then Continue For
+                    If Not o.Filter.ORDateRangeFilter.ModifiedDateRangeFilter.Accepts(x) Then Continue For
+                    If Not o.Filter.ORRefNumberFilter.RefNumberRangeFilter.Accepts(x) Then Continue For
                     found.Add(x)
                 Next
             End If
-            If found.Count = 0 Then Return IResponse.NoRecords()
-            Dim lines As Boolean = IncludeLineItems.IsSet() AndAlso IncludeLineItems.GetValue()
-            Return IResponse.Ok(MakeList(found.Select(Function(x) c.Shape(x, IncludeRetElementList, OwnerIDList, lines))))
+            Return Answer(c, found, IncludeLineItems.IsSet() AndAlso IncludeLineItems.GetValue())
         End Function
     End Class
 
     Public Class IPurchaseOrderQuery
-        Inherits QBTxnQuery
-        Public ReadOnly Property ORTxnQuery As New IORTxnQuery
-        Friend Overrides ReadOnly Property Query As QBORTxnQuery
-            Get
-                Return ORTxnQuery
-            End Get
-        End Property
-        Friend Overrides ReadOnly Property Kind As String
-            Get
-                Return "PurchaseOrderRet"
-            End Get
-        End Property
-        Friend Overrides Function MakeList(ByVal found As IEnumerable(Of XElement)) As Object
-            Dim l As New IPurchaseOrderRetList
-            l.Items.AddRange(found.Select(Function(x) New IPurchaseOrderRet(x)))
-            Return l
-        End Function
+        Inherits QBTxnQuery(Of IORTxnQuery, IPurchaseOrderRetList, IPurchaseOrderRet)
+        Public ReadOnly Property ORTxnQuery As IORTxnQuery = Query
+        Public Sub New()
+            MyBase.New("PurchaseOrderRet", Function(x) New IPurchaseOrderRet(x))
+        End Sub
     End Class
 
     Public Class ISalesOrderQuery
-        Inherits QBTxnQuery
-        Public ReadOnly Property ORTxnNoAccountQuery As New IORTxnNoAccountQuery
-        Friend Overrides ReadOnly Property Query As QBORTxnQuery
-            Get
-                Return ORTxnNoAccountQuery
-            End Get
-        End Property
-        Friend Overrides ReadOnly Property Kind As String
-            Get
-                Return "SalesOrderRet"
-            End Get
-        End Property
-        Friend Overrides Function MakeList(ByVal found As IEnumerable(Of XElement)) As Object
-            Dim l As New ISalesOrderRetList
-            l.Items.AddRange(found.Select(Function(x) New ISalesOrderRet(x)))
-            Return l
-        End Function
+        Inherits QBTxnQuery(Of IORTxnNoAccountQuery, ISalesOrderRetList, ISalesOrderRet)
+        Public ReadOnly Property ORTxnNoAccountQuery As IORTxnNoAccountQuery = Query
+        Public Sub New()
+            MyBase.New("SalesOrderRet", Function(x) New ISalesOrderRet(x))
+        End Sub
     End Class
 
     Public Class IInvoiceQuery
-        Inherits QBTxnQuery
-        Public ReadOnly Property ORInvoiceQuery As New IORInvoiceQuery
-        Friend Overrides ReadOnly Property Query As QBORTxnQuery
-            Get
-                Return ORInvoiceQuery
-            End Get
-        End Property
-        Friend Overrides ReadOnly Property Kind As String
-            Get
-                Return "InvoiceRet"
-            End Get
-        End Property
-        Friend Overrides Function MakeList(ByVal found As IEnumerable(Of XElement)) As Object
-            Dim l As New IInvoiceRetList
-            l.Items.AddRange(found.Select(Function(x) New IInvoiceRet(x)))
-            Return l
-        End Function
+        Inherits QBTxnQuery(Of IORInvoiceQuery, IInvoiceRetList, IInvoiceRet)
+        Public ReadOnly Property ORInvoiceQuery As IORInvoiceQuery = Query
+        Public Sub New()
+            MyBase.New("InvoiceRet", Function(x) New IInvoiceRet(x))
+        End Sub
     End Class
 #End Region
 
@@ -214,82 +194,53 @@ Namespace Interop.QBFC10
     End Class
 
     ''' <summary>A list query: the active entries of the given kinds.</summary>
-    Public MustInherit Class QBListQuery
-        Inherits QBRequest
-        Public ReadOnly Property IncludeRetElementList As New IBSTRList
-        Public ReadOnly Property OwnerIDList As New IBSTRList
-        Friend MustOverride ReadOnly Property Kinds As String()
-        Friend MustOverride Function MakeList(ByVal found As IEnumerable(Of XElement)) As Object
+    Public MustInherit Class QBListQuery(Of L As {QBList(Of R), New}, R)
+        Inherits QBQuery(Of L, R)
+        Private ReadOnly m_kinds As String()
+        Friend Sub New(ByVal make As Func(Of XElement, R), ByVal ParamArray kinds As String())
+            MyBase.New(make)
+            m_kinds = kinds
+        End Sub
         Friend Overridable Function Accepts(ByVal x As XElement) As Boolean
             Return True
         End Function
         Friend Overrides Function Run(ByVal c As QBCompany) As IResponse
-            Dim found As List(Of XElement) = c.Root.Elements().Where(Function(x) Kinds.Contains(x.Name.LocalName) AndAlso QBXml.Text(x, "IsActive") <> "false" AndAlso Accepts(x)).ToList()
-            If found.Count = 0 Then Return IResponse.NoRecords()
-            Return IResponse.Ok(MakeList(found.Select(Function(x) c.Shape(x, IncludeRetElementList, OwnerIDList, True))))
+            Return Answer(c, c.Root.Elements().Where(Function(x) m_kinds.Contains(x.Name.LocalName) AndAlso QBXml.Text(x, "IsActive") <> "false" AndAlso Accepts(x)).ToList(), True)
         End Function
     End Class
 
     ''' <summary>Items of every kind; each answer's member named after the item's kind is set.</summary>
     Public Class IItemQuery
-        Inherits QBListQuery
-        Friend Overrides ReadOnly Property Kinds As String()
-            Get
-                Return QBCompany.ItemKinds
-            End Get
-        End Property
-        Friend Overrides Function MakeList(ByVal found As IEnumerable(Of XElement)) As Object
-            Dim l As New IORItemRetList
-            l.Items.AddRange(found.Select(Function(x) New IORItemRet(x)))
-            Return l
-        End Function
+        Inherits QBListQuery(Of IORItemRetList, IORItemRet)
+        Public Sub New()
+            MyBase.New(Function(x) New IORItemRet(x), QBCompany.ItemKinds)
+        End Sub
     End Class
 
     Public Class IItemDiscountQuery
-        Inherits QBListQuery
-        Friend Overrides ReadOnly Property Kinds As String()
-            Get
-                Return {"ItemDiscountRet"}
-            End Get
-        End Property
-        Friend Overrides Function MakeList(ByVal found As IEnumerable(Of XElement)) As Object
-            Dim l As New IItemDiscountRetList
-            l.Items.AddRange(found.Select(Function(x) New IItemDiscountRet(x)))
-            Return l
-        End Function
+        Inherits QBListQuery(Of IItemDiscountRetList, IItemDiscountRet)
+        Public Sub New()
+            MyBase.New(Function(x) New IItemDiscountRet(x), "ItemDiscountRet")
+        End Sub
     End Class
 
     Public Class IUnitOfMeasureSetQuery
-        Inherits QBListQuery
-        Friend Overrides ReadOnly Property Kinds As String()
-            Get
-                Return {"UnitOfMeasureSetRet"}
-            End Get
-        End Property
-        Friend Overrides Function MakeList(ByVal found As IEnumerable(Of XElement)) As Object
-            Dim l As New IUnitOfMeasureSetRetList
-            l.Items.AddRange(found.Select(Function(x) New IUnitOfMeasureSetRet(x)))
-            Return l
-        End Function
+        Inherits QBListQuery(Of IUnitOfMeasureSetRetList, IUnitOfMeasureSetRet)
+        Public Sub New()
+            MyBase.New(Function(x) New IUnitOfMeasureSetRet(x), "UnitOfMeasureSetRet")
+        End Sub
     End Class
 
     ''' <summary>Accounts, of the types in AccountTypeList when it has any.</summary>
     Public Class IAccountQuery
-        Inherits QBListQuery
+        Inherits QBListQuery(Of IAccountRetList, IAccountRet)
         Public ReadOnly Property ORAccountListQuery As New IORAccountListQuery
-        Friend Overrides ReadOnly Property Kinds As String()
-            Get
-                Return {"AccountRet"}
-            End Get
-        End Property
+        Public Sub New()
+            MyBase.New(Function(x) New IAccountRet(x), "AccountRet")
+        End Sub
         Friend Overrides Function Accepts(ByVal x As XElement) As Boolean
             Dim types As IENAccountTypeList = ORAccountListQuery.AccountListFilter.AccountTypeList
             Return types.Count = 0 OrElse types.Items.Any(Function(t) "at" & QBXml.Text(x, "AccountType") = t.ToString())
-        End Function
-        Friend Overrides Function MakeList(ByVal found As IEnumerable(Of XElement)) As Object
-            Dim l As New IAccountRetList
-            l.Items.AddRange(found.Select(Function(x) New IAccountRet(x)))
-            Return l
         End Function
     End Class
 #End Region
