@@ -44,13 +44,18 @@ Namespace Interop.QBFC10
         Public ReadOnly Property TxnDate As New IQBDateType
         Public ReadOnly Property Memo As New IQBStringType
         Public ReadOnly Property IncludeRetElementList As New IBSTRList
-        Friend MustOverride ReadOnly Property Kind As String
-        Friend MustOverride ReadOnly Property OrderKind As String
-        Friend MustOverride ReadOnly Property DoneQty As String
+        ''' <summary>The elements of the new transaction and of the order its lines link to, and the order line's quantity they raise.</summary>
+        Friend ReadOnly Kind, OrderKind, DoneQty As String
+        Private ReadOnly m_answer As Func(Of XElement, Object)
+        Friend Sub New(ByVal kind As String, ByVal orderKind As String, ByVal doneQty As String, ByVal answer As Func(Of XElement, Object))
+            Me.Kind = kind
+            Me.OrderKind = orderKind
+            Me.DoneQty = doneQty
+            m_answer = answer
+        End Sub
         Friend MustOverride ReadOnly Property Lines As IEnumerable(Of QBLineAdd)
         ''' <summary>Adds the header elements after TxnID, or answers the error.</summary>
         Friend MustOverride Function Header(ByVal c As QBCompany, ByVal t As XElement) As IResponse
-        Friend MustOverride Function Answer(ByVal x As XElement) As Object
 
         Friend Overrides Function Run(ByVal c As QBCompany) As IResponse
             Dim now As String = QBCompany.Stamp()
@@ -100,7 +105,7 @@ Namespace Interop.QBFC10
             Next
             c.Root.Add(t)
             c.Save()
-            Return IResponse.Ok(Answer(c.Shape(t, IncludeRetElementList, New IBSTRList, True)))
+            Return IResponse.Ok(m_answer(c.Shape(t, IncludeRetElementList, New IBSTRList, True)))
         End Function
     End Class
 
@@ -108,21 +113,9 @@ Namespace Interop.QBFC10
         Inherits QBTxnAdd
         Public ReadOnly Property VendorRef As New IQBBaseRef
         Public ReadOnly Property ORItemLineAddList As New IORItemLineAddList
-        Friend Overrides ReadOnly Property Kind As String
-            Get
-                Return "ItemReceiptRet"
-            End Get
-        End Property
-        Friend Overrides ReadOnly Property OrderKind As String
-            Get
-                Return "PurchaseOrderRet"
-            End Get
-        End Property
-        Friend Overrides ReadOnly Property DoneQty As String
-            Get
-                Return "ReceivedQuantity"
-            End Get
-        End Property
+        Public Sub New()
+            MyBase.New("ItemReceiptRet", "PurchaseOrderRet", "ReceivedQuantity", Function(x) New IItemReceiptRet(x))
+        End Sub
         Friend Overrides ReadOnly Property Lines As IEnumerable(Of QBLineAdd)
             Get
                 Return ORItemLineAddList.Items.Select(Function(a) CType(a.ItemLineAdd, QBLineAdd))
@@ -134,9 +127,6 @@ Namespace Interop.QBFC10
             t.Add(QBXml.RefElement("VendorRef", vendor))
             Return Nothing
         End Function
-        Friend Overrides Function Answer(ByVal x As XElement) As Object
-            Return New IItemReceiptRet(x)
-        End Function
     End Class
 
     Public Class IInvoiceAdd
@@ -146,21 +136,9 @@ Namespace Interop.QBFC10
         Public ReadOnly Property ItemSalesTaxRef As New IQBBaseRef
         Public ReadOnly Property CustomerSalesTaxCodeRef As New IQBBaseRef
         Public ReadOnly Property ORInvoiceLineAddList As New IORInvoiceLineAddList
-        Friend Overrides ReadOnly Property Kind As String
-            Get
-                Return "InvoiceRet"
-            End Get
-        End Property
-        Friend Overrides ReadOnly Property OrderKind As String
-            Get
-                Return "SalesOrderRet"
-            End Get
-        End Property
-        Friend Overrides ReadOnly Property DoneQty As String
-            Get
-                Return "Invoiced"
-            End Get
-        End Property
+        Public Sub New()
+            MyBase.New("InvoiceRet", "SalesOrderRet", "Invoiced", Function(x) New IInvoiceRet(x))
+        End Sub
         Friend Overrides ReadOnly Property Lines As IEnumerable(Of QBLineAdd)
             Get
                 Return ORInvoiceLineAddList.Items.Select(Function(a) CType(a.InvoiceLineAdd, QBLineAdd))
@@ -189,9 +167,6 @@ Namespace Interop.QBFC10
             Next
             t.Add(New XElement("RefNumber", last + 1))
             Return Nothing
-        End Function
-        Friend Overrides Function Answer(ByVal x As XElement) As Object
-            Return New IInvoiceRet(x)
         End Function
     End Class
 
