@@ -38,8 +38,10 @@ Namespace Verification
         ''' <summary>A table whose rows are of type R.</summary>
         Public MustInherit Class QBTable(Of R As DataRow)
             Inherits DataTable
-            Protected Sub New(ByVal name As String)
+            Private ReadOnly m_make As Func(Of DataRowBuilder, R)
+            Protected Sub New(ByVal name As String, ByVal make As Func(Of DataRowBuilder, R))
                 MyBase.New(name)
+                m_make = make
             End Sub
             Default Public ReadOnly Property Item(ByVal index As Integer) As R
                 Get
@@ -49,20 +51,60 @@ Namespace Verification
             Protected Overrides Function GetRowType() As Type
                 Return GetType(R)
             End Function
+            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
+                Return m_make(builder)
+            End Function
             Protected Function Find(ByVal ParamArray keys() As Object) As R
                 Return CType(Rows.Find(keys), R)
             End Function
         End Class
 
+        ''' <summary>A row of one transaction.</summary>
+        Public MustInherit Class QBTxnRow
+            Inherits DataRow
+            Friend Sub New(ByVal rb As DataRowBuilder)
+                MyBase.New(rb)
+            End Sub
+            Public Property TxnID As String
+                Get
+                    Return CStr(Me("TxnID"))
+                End Get
+                Set(ByVal v As String)
+                    Me("TxnID") = v
+                End Set
+            End Property
+        End Class
+
+        ''' <summary>A row of the handheld's counts: the transaction's ref number and its vendor or customer.</summary>
+        Public MustInherit Class QBCountRow
+            Inherits QBTxnRow
+            Friend Sub New(ByVal rb As DataRowBuilder)
+                MyBase.New(rb)
+            End Sub
+            Public Property RefN As String
+                Get
+                    Return CStr(Me("RefN"))
+                End Get
+                Set(ByVal v As String)
+                    Me("RefN") = v
+                End Set
+            End Property
+            Public Property Entity As String
+                Get
+                    Return CStr(Me("Entity"))
+                End Get
+                Set(ByVal v As String)
+                    Me("Entity") = v
+                End Set
+            End Property
+        End Class
+
         Public Class QBFileInfoDataTable
             Inherits QBTable(Of QBFileInfoRow)
             Public Sub New()
-                MyBase.New("QBFileInfo")
+                MyBase.New("QBFileInfo", Function(b) New QBFileInfoRow(b))
                 AddColumns(Me, "Country", S, "XmlMajor", GetType(Short), "XmlMinor", GetType(Short))
             End Sub
-            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-                Return New QBFileInfoRow(builder)
-            End Function
         End Class
 
         Public Class QBFileInfoRow
@@ -99,7 +141,7 @@ Namespace Verification
         Public Class TransactionDataTable
             Inherits QBTable(Of TransactionRow)
             Public Sub New()
-                MyBase.New("Transaction")
+                MyBase.New("Transaction", Function(b) New TransactionRow(b))
                 AddColumns(Me, "TxnID", S, "RefN", S, "Name", S, "_Class", S, "ModDate", T, "DDate", T, "DueDate", T,
                            "Address1", S, "Address2", S, "ShipMethod", S, "Memo", S, "Msg", S, "IsToBePrinted", B,
                            "IsClosed", B, "ItemCount", D, "TotalAmount", D, "Other", S, "PON", S, "Status", S)
@@ -110,24 +152,13 @@ Namespace Verification
             Public Sub AddTransactionRow(ByVal row As TransactionRow)
                 Rows.Add(row)
             End Sub
-            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-                Return New TransactionRow(builder)
-            End Function
         End Class
 
         Public Class TransactionRow
-            Inherits DataRow
+            Inherits QBTxnRow
             Friend Sub New(ByVal rb As DataRowBuilder)
                 MyBase.New(rb)
             End Sub
-            Public Property TxnID As String
-                Get
-                    Return CStr(Me("TxnID"))
-                End Get
-                Set(ByVal v As String)
-                    Me("TxnID") = v
-                End Set
-            End Property
             Public Property RefN As String
                 Get
                     Return CStr(Me("RefN"))
@@ -278,7 +309,7 @@ Namespace Verification
         Public Class TxnLineDataTable
             Inherits QBTable(Of TxnLineRow)
             Public Sub New()
-                MyBase.New("TxnLine")
+                MyBase.New("TxnLine", Function(b) New TxnLineRow(b))
                 AddColumns(Me, "TxnID", S, "Name", S, "Type", S, "Status", GetType(Integer), "LineQty", D, "PrevQty", D,
                            "ScanQty", D, "RemQty", D, "HasSerial", B, "HasLot", B, "Unit", S, "Conversion", D,
                            "Description", S, "Location", S, "Barcode", S, "Other1", S, "Other2", S, "IsClosed", B)
@@ -290,24 +321,13 @@ Namespace Verification
             Public Sub AddTxnLineRow(ByVal row As TxnLineRow)
                 Rows.Add(row)
             End Sub
-            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-                Return New TxnLineRow(builder)
-            End Function
         End Class
 
         Public Class TxnLineRow
-            Inherits DataRow
+            Inherits QBTxnRow
             Friend Sub New(ByVal rb As DataRowBuilder)
                 MyBase.New(rb)
             End Sub
-            Public Property TxnID As String
-                Get
-                    Return CStr(Me("TxnID"))
-                End Get
-                Set(ByVal v As String)
-                    Me("TxnID") = v
-                End Set
-            End Property
             Public Property Name As String
                 Get
                     Return CStr(Me("Name"))
@@ -449,15 +469,12 @@ Namespace Verification
         Public Class ItemListDataTable
             Inherits QBTable(Of ItemListRow)
             Public Sub New()
-                MyBase.New("ItemList")
+                MyBase.New("ItemList", Function(b) New ItemListRow(b))
                 AddColumns(Me, "Name", S, "Type", S, "UOM", S, "Serial", B, "Lot", B)
                 PrimaryKey = New DataColumn() {Columns("Name")}
             End Sub
             Public Function FindByName(ByVal Name As String) As ItemListRow
                 Return Find(Name)
-            End Function
-            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-                Return New ItemListRow(builder)
             End Function
         End Class
 
@@ -496,16 +513,13 @@ Namespace Verification
         Public Class UOMDataTable
             Inherits QBTable(Of UOMRow)
             Public Sub New()
-                MyBase.New("UOM")
+                MyBase.New("UOM", Function(b) New UOMRow(b))
                 AddColumns(Me, "ListID", S, "UnitName", S, "Abbreviation", S, "Ratio", D)
                 PrimaryKey = New DataColumn() {Columns("ListID"), Columns("UnitName")}
             End Sub
             ''' <summary>ListID holds the unit set's full name, the key the lines and items give.</summary>
             Public Function FindByListIDUnitName(ByVal ListID As String, ByVal UnitName As String) As UOMRow
                 Return Find(ListID, UnitName)
-            End Function
-            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-                Return New UOMRow(builder)
             End Function
         End Class
 
@@ -535,15 +549,12 @@ Namespace Verification
         Public Class DiscountItemsDataTable
             Inherits QBTable(Of DiscountItemsRow)
             Public Sub New()
-                MyBase.New("DiscountItems")
+                MyBase.New("DiscountItems", Function(b) New DiscountItemsRow(b))
                 AddColumns(Me, "Name", S)
                 PrimaryKey = New DataColumn() {Columns("Name")}
             End Sub
             Public Function FindByName(ByVal Name As String) As DiscountItemsRow
                 Return Find(Name)
-            End Function
-            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-                Return New DiscountItemsRow(builder)
             End Function
         End Class
 
@@ -558,17 +569,14 @@ Namespace Verification
         Public Class UpdateDataTable
             Inherits QBTable(Of UpdateRow)
             Public Sub New()
-                MyBase.New("Update")
+                MyBase.New("Update", Function(b) New UpdateRow(b))
                 AddColumns(Me, "Selected", B, "Who", S, "TxnID", S, "_Item", S, "RefN", S, "Entity", S, "Qty", D)
                 Columns("Selected").DefaultValue = False
             End Sub
-            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-                Return New UpdateRow(builder)
-            End Function
         End Class
 
         Public Class UpdateRow
-            Inherits DataRow
+            Inherits QBCountRow
             Friend Sub New(ByVal rb As DataRowBuilder)
                 MyBase.New(rb)
             End Sub
@@ -588,36 +596,12 @@ Namespace Verification
                     Me("Who") = v
                 End Set
             End Property
-            Public Property TxnID As String
-                Get
-                    Return CStr(Me("TxnID"))
-                End Get
-                Set(ByVal v As String)
-                    Me("TxnID") = v
-                End Set
-            End Property
             Public Property _Item As String
                 Get
                     Return CStr(Me("_Item"))
                 End Get
                 Set(ByVal v As String)
                     Me("_Item") = v
-                End Set
-            End Property
-            Public Property RefN As String
-                Get
-                    Return CStr(Me("RefN"))
-                End Get
-                Set(ByVal v As String)
-                    Me("RefN") = v
-                End Set
-            End Property
-            Public Property Entity As String
-                Get
-                    Return CStr(Me("Entity"))
-                End Get
-                Set(ByVal v As String)
-                    Me("Entity") = v
                 End Set
             End Property
             Public Property Qty As Double
@@ -634,45 +618,18 @@ Namespace Verification
         Public Class LineDetailDataDataTable
             Inherits QBTable(Of LineDetailDataRow)
             Public Sub New()
-                MyBase.New("LineDetailData")
+                MyBase.New("LineDetailData", Function(b) New LineDetailDataRow(b))
                 AddColumns(Me, "TxnID", S, "RefN", S, "Entity", S, "_Class", S, "TxnDeleted", B, "Who", S, "_Item", S,
                            "Detail", S, "Qty", D)
                 Columns("TxnDeleted").DefaultValue = False
             End Sub
-            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-                Return New LineDetailDataRow(builder)
-            End Function
         End Class
 
         Public Class LineDetailDataRow
-            Inherits DataRow
+            Inherits QBCountRow
             Friend Sub New(ByVal rb As DataRowBuilder)
                 MyBase.New(rb)
             End Sub
-            Public Property TxnID As String
-                Get
-                    Return CStr(Me("TxnID"))
-                End Get
-                Set(ByVal v As String)
-                    Me("TxnID") = v
-                End Set
-            End Property
-            Public Property RefN As String
-                Get
-                    Return CStr(Me("RefN"))
-                End Get
-                Set(ByVal v As String)
-                    Me("RefN") = v
-                End Set
-            End Property
-            Public Property Entity As String
-                Get
-                    Return CStr(Me("Entity"))
-                End Get
-                Set(ByVal v As String)
-                    Me("Entity") = v
-                End Set
-            End Property
             Public Property _Class As String
                 Get
                     Return CStr(Me("_Class"))
