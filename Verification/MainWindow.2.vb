@@ -112,7 +112,7 @@ Namespace Verification
         End Sub
 
         ''' <summary>
-        ''' Moves the files out of the handheld folder's Exports (into Received beside the program),
+        ''' Moves the loaded transactions' files out of the handheld folder's Exports (into Received beside the program),
         ''' reads each transaction's counts and the statuses of LStat.txt, and keeps them.
         ''' </summary>
         Public Sub ReceiveFromHandheld()
@@ -127,6 +127,9 @@ Namespace Verification
                     Dim name As String = Path.GetFileName(f)
                     Dim isStatus As Boolean = name.Equals("LStat.txt", StringComparison.OrdinalIgnoreCase)
                     If Not isStatus AndAlso Not name.StartsWith("T") Then Continue For
+                    ' A file of a transaction that is not loaded here (another program's) stays in Exports.
+                    Dim id As String = (File.ReadLines(f).FirstOrDefault & vbTab & vbTab).Split(ControlChars.Tab)(1)
+                    If Not isStatus AndAlso QBD.Transaction.Select("TxnID = '" & id.Replace("'", "''") & "'").Length = 0 Then Continue For
                     Dim dest As String = Path.Combine(received, name)
                     If File.Exists(dest) Then File.Delete(dest)
                     File.Move(f, dest)

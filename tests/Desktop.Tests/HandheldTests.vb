@@ -45,9 +45,16 @@ Public Class HandheldTests
                 w.LoadByRefN("7", "")
                 w.SendToHandheld()
             End Using
-            Assert.Equal("HD" & vbTab & "PO-1" & vbTab & "7" & vbTab & "Acme Supply" & vbTab & #12/10/2026#.ToShortDateString & vbTab & "Open" & vbTab & "1" & vbTab & vbCrLf &
-                         "DT" & vbTab & "Widget" & vbTab & vbTab & "Blue widget" & vbTab & vbTab & "6" & vbTab & "0" & vbTab & "True" & vbTab & "False" & vbTab & "ea" & vbTab & vbTab & "1" & vbTab & "6" & vbTab & vbCrLf,
-                         File.ReadAllText(Path.Combine(hh, "Imports", "T7.txt")))
+            ' The handheld program's own ScanData lists and opens the file, as after its Get and Scan.
+            Mobile_Verification.ScanData.DataDir = Path.Combine(hh, "Imports")
+            Dim sd As New Mobile_Verification.ScanData
+            sd.TRANS.Fill()
+            Dim t As Mobile_Verification.ScanData.TRANSRow = sd.TRANS.FindByREFN("7")
+            t.LoadFile()
+            Assert.Equal({"PO-1", "Acme Supply", #12/10/2026#.ToShortDateString, "Open", "1"}, {t.TXNID, t.WHO, t.TDATE, t.STATUS, CStr(t.MODE)})
+            Assert.True(Mobile_Verification.ScanData.LIMode.IsSerial)
+            Dim d As Mobile_Verification.ScanData.DETAILRow = sd.DETAIL.Cast(Of Mobile_Verification.ScanData.DETAILRow).Single
+            Assert.Equal({"Widget", "Blue widget", "6", "0", "6", "ea", "1", "True", "False"}, {d.NAME, d.DSC, CStr(d.QTY), CStr(d.CNT), CStr(d.SQTY), d.UNT, CStr(d.UCNV), CStr(d.SER), CStr(d.LOT)})
             Assert.Equal("Sent", CType(w.QBD.Transaction.Rows(0), QBData.TransactionRow).Status)
         Finally
             Close(w)
@@ -62,10 +69,12 @@ Public Class HandheldTests
             w.LoadByRefN("7", "")
             Dim files As New Dictionary(Of String, String) From {
                 {"T7.txt", Counted("PO-1", "7", "Acme Supply", "Short", DT("Widget", 6, 2), "LI" & vbTab & "SN1" & vbTab & "1", "LI" & vbTab & "SN2" & vbTab & "1")},
-                {"LStat.txt", "PO-1" & vbTab & "Short" & vbTab & "##STOP##" & vbCrLf}}
+                {"T1001.txt", Counted("SO-1", "1001", "Bob's Shop", "Short", DT("Widget", 4, 1))},
+                {"LStat.txt", "PO-1" & vbTab & "Short" & vbTab & "SO-1" & vbTab & "Short" & vbTab & "##STOP##" & vbCrLf}}
             Using Handheld(part, files)
                 w.ReceiveFromHandheld()
-                Assert.Empty(Directory.GetFiles(Path.Combine(w.HandheldFolder, "Exports")))
+                ' The sales order's file is not loaded here: it stays for the sales-order program.
+                Assert.Equal({"T1001.txt"}, Directory.GetFiles(Path.Combine(w.HandheldFolder, "Exports")).Select(Function(f) Path.GetFileName(f)))
             End Using
             Dim u As QBData.UpdateRow = CType(w.QBD.Update.Rows(0), QBData.UpdateRow)
             Assert.Equal({"PO-1", "Widget", "7", "Acme Supply", "2", "True"}, {u.TxnID, u._Item, u.RefN, u.Entity, CStr(u.Qty), CStr(u.Selected)})
