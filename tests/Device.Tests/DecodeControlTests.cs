@@ -15,6 +15,7 @@ namespace Device.Tests
         class Scanner : DecodeControl
         {
             public readonly List<DecodeMsg> Results = new List<DecodeMsg>();
+            public byte[] IQImage { get { return bIqData; } }
 
             public Scanner()
             {

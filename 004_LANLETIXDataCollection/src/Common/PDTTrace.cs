@@ -11,10 +11,6 @@ namespace LANLETIX.Logger
     {
         private StreamWriter writer;
 
-        public PDTTrace()
-        {
-        }
-
         public void Open(string path)
         {
             lock (this)

@@ -4,7 +4,8 @@ using System.Runtime.InteropServices;
 namespace LANLETIX.DataCollection
 {
     /// <summary>
-    /// The operating-system functions (coredll.dll) that the decoding and imaging controls call.
+    /// The operating-system functions (coredll.dll) and the device check (pdtdevice.dll) that the
+    /// decoding and imaging controls call.
     /// </summary>
     public static class WinAPI
     {
@@ -43,10 +44,8 @@ namespace LANLETIX.DataCollection
         public static extern bool UnregisterHotKey(IntPtr hWnd, int id);
 
         /// <summary>True when the device carries the scan engine that these controls drive.</summary>
-        public static bool IsValidDevice()
-        {
-            return PDTDevice.UtilMethods.IsValidDevice() != 0;
-        }
+        [DllImport("pdtdevice.dll")]
+        public static extern bool IsValidDevice();
     }
 }
 

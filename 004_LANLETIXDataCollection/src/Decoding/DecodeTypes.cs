@@ -62,7 +62,6 @@ namespace LANLETIX.DataCollection.Decoding
     /// <summary>The key that triggers a scan, as a virtual-key code; 0 for none.</summary>
     public enum TriggerKeyEnum
     {
-        TK_NONE = 0,
     }
 
     /// <summary>One scan's result as the decoding control reports it.</summary>
@@ -98,9 +97,6 @@ namespace LANLETIX.DataCollection.Decoding
     {
         public DecodeException(Result result) : base("Decoder error " + result)
         {
-            ResultCode = result;
         }
-
-        public Result ResultCode { get; }
     }
 }

@@ -3,7 +3,7 @@ using System.Text;
 
 namespace LANLETIX.DataCollection.PDTDevice
 {
-    /// <summary>The handheld's device functions: scan LEDs, front speaker, sounds, identity.</summary>
+    /// <summary>The handheld's device functions: scan LEDs, front speaker, sounds, serial number.</summary>
     public static class UtilMethods
     {
         private const string Dll = "pdtdevice.dll";
@@ -27,12 +27,9 @@ namespace LANLETIX.DataCollection.PDTDevice
         public static extern bool PlayFrontSpeaker(int frequency, int milliseconds);
 
         [DllImport(Dll)]
-        internal static extern int IsValidDevice();
-
-        [DllImport(Dll, EntryPoint = "GetSerialNumber")]
         private static extern int GetSerialNumber(StringBuilder buffer, int size);
 
-        [DllImport("coredll.dll", EntryPoint = "PlaySound")]
+        [DllImport("coredll.dll")]
         private static extern bool PlaySound(string file, System.IntPtr module, int flags);
 
         private const int SND_FILENAME = 0x00020000;

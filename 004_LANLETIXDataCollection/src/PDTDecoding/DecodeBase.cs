@@ -41,12 +41,6 @@ namespace LANLETIX.DataCollection.PDTDecoding
             }
         }
 
-        /// <summary>The image captured by the last CaptureIQImage.</summary>
-        public byte[] IQImage
-        {
-            get { return bIqData; }
-        }
-
         [DefaultValue(true)]
         public bool AutoSounds { get; set; } = true;
 

@@ -1,5 +1,4 @@
 using System;
-using LANLETIX.DataCollection.Decoding;
 
 namespace LANLETIX.DataCollection.PDTDecoding
 {

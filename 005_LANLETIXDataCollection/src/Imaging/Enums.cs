@@ -1,5 +1,3 @@
-using System;
-
 namespace LANLETIX.DataCollection.Imaging
 {
 	/// <summary>
