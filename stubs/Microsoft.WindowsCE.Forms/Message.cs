@@ -9,7 +9,6 @@ namespace Microsoft.WindowsCE.Forms
         public int Msg { get; set; }
         public IntPtr WParam { get; set; }
         public IntPtr LParam { get; set; }
-        public IntPtr Result { get; set; }
 
         public static Message Create(IntPtr hWnd, int msg, IntPtr wparam, IntPtr lparam)
         {

@@ -6,7 +6,7 @@ using System.Windows.Forms;
 
 namespace Microsoft.WindowsCE.Forms
 {
-    public class MessageWindow : IDisposable
+    public class MessageWindow
     {
         // Messages that native code posts (coredll's PostMessage) come back through this callback.
         private delegate int PostCallback(IntPtr hwnd, int msg, IntPtr wParam, IntPtr lParam);
@@ -41,30 +41,15 @@ namespace Microsoft.WindowsCE.Forms
         {
         }
 
-        /// <summary>Delivers m at once to its window; m.Result then holds its answer.</summary>
+        /// <summary>Delivers m to its window on the window's thread and waits until it is handled.</summary>
         public static void SendMessage(ref Message m)
         {
             MessageWindow w = Find(m.HWnd);
-            if (w == null)
-            {
-                return;
-            }
-            if (w.sink.InvokeRequired)
+            if (w != null)
             {
                 Message copy = m;
                 w.sink.Invoke((MethodInvoker)delegate { w.WndProc(ref copy); });
-                m = copy;
             }
-            else
-            {
-                w.WndProc(ref m);
-            }
-        }
-
-        /// <summary>Queues m for its window's thread and returns at once.</summary>
-        public static void PostMessage(ref Message m)
-        {
-            Post(m);
         }
 
         private static bool Post(Message m)
@@ -85,15 +70,6 @@ namespace Microsoft.WindowsCE.Forms
                 windows.TryGetValue(hwnd, out MessageWindow w);
                 return w;
             }
-        }
-
-        public void Dispose()
-        {
-            lock (windows)
-            {
-                windows.Remove(Hwnd);
-            }
-            sink.Dispose();
         }
     }
 }

@@ -8,7 +8,7 @@ namespace Device.Tests
 {
     public class MsgTrapTests
     {
-        static void Handler(ref Message m) { m.Result = new IntPtr(m.Msg); }
+        static void Handler(ref Message m) { m.LParam = new IntPtr(m.Msg); }
         static void Other(ref Message m) { }
 
         [Fact]
@@ -24,7 +24,7 @@ namespace Device.Tests
 
             var m = Message.Create(IntPtr.Zero, 0x312, IntPtr.Zero, IntPtr.Zero);
             a.InvokeHandler(ref m);
-            Assert.Equal(new IntPtr(0x312), m.Result);
+            Assert.Equal(new IntPtr(0x312), m.LParam);
         }
 
         [Fact]
