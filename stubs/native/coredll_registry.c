@@ -41,14 +41,12 @@ int RegCreateKeyEx(void *hKey, const char *subKey, int reserved, const char *cls
                    int sam, void *security, void **result, int *disposition)
 {
     const char *root = root_name((uintptr_t)hKey);
-    RegKey *parent = key_of(hKey);
     int rc = 6; /* ERROR_INVALID_HANDLE */
-    if (root || parent) {
+    if (root) {
         rc = 8; /* ERROR_NOT_ENOUGH_MEMORY */
         for (int i = 0; i < MAX_ITEMS; i++)
             if (!keys[i].open) {
-                snprintf(keys[i].path, sizeof keys[i].path, "%s\\%s", root ? root : parent->path,
-                         subKey ? subKey : "");
+                snprintf(keys[i].path, sizeof keys[i].path, "%s\\%s", root, subKey ? subKey : "");
                 keys[i].open = 1;
                 *result = (void *)(uintptr_t)(KEY_TAG + i + 1);
                 if (disposition) *disposition = 1; /* REG_CREATED_NEW_KEY */
@@ -56,7 +54,7 @@ int RegCreateKeyEx(void *hKey, const char *subKey, int reserved, const char *cls
                 break;
             }
     }
-    fprintf(stderr, "coredll: RegCreateKeyEx(%s, \"%s\") = %d\n", root ? root : "key",
+    fprintf(stderr, "coredll: RegCreateKeyEx(%s, \"%s\") = %d\n", root ? root : "?",
             subKey ? subKey : "", rc);
     return rc;
 }
