@@ -42,7 +42,7 @@ Public Module Base
 
     Public ReadOnly Property ScrollWidth() As Integer
         Get
-            Return SystemInformation.VerticalScrollBarWidth
+            Return CtrlHelper.GetVScrollWidth()
         End Get
     End Property
 
@@ -159,7 +159,6 @@ Public Module Base
         Data.Sites.Fill()
         Scanner = New ScannerBase.DeviceScanner
 
-        Forms.Clear()
         Forms(FormsType.Main) = New FrmMain
         Forms(FormsType.IO) = New FrmIO
         Forms(FormsType.Settings) = New FrmSettings
@@ -193,8 +192,6 @@ Public Module Base
                 Return
             Case FormsType.Back
                 frm = FormsType.Main
-            Case FormsType.ExChoose
-                frm = FormsType.List
         End Select
         Dim f As MForm = Forms(frm)
         TopForm = f

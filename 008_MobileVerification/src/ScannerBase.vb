@@ -29,7 +29,7 @@ Namespace Global.ScannerBase
 
         ReadOnly Property IsScanner() As Boolean
 
-        Property Enabled(ByVal form As Form) As Boolean
+        WriteOnly Property Enabled(ByVal form As Form) As Boolean
 
         ReadOnly Property SerialNumber() As String
 
@@ -76,10 +76,7 @@ Namespace Global.ScannerBase
             End Get
         End Property
 
-        Public Property Enabled(ByVal form As Form) As Boolean Implements IScanner.Enabled
-            Get
-                Return m_armed.Contains(form)
-            End Get
+        Public WriteOnly Property Enabled(ByVal form As Form) As Boolean Implements IScanner.Enabled
             Set(ByVal value As Boolean)
                 If value = m_armed.Contains(form) Then Return
                 If value Then

@@ -16,8 +16,7 @@ namespace LitS3CF20.S3
     /// <summary>A request the store refused; TimeDifference is the store clock minus the local clock when it was off.</summary>
     public class S3Exception : Exception
     {
-        public S3Exception(string code, string message) : base(code + ": " + message) { Code = code; }
-        public string Code { get; private set; }
+        public S3Exception(string code, string message) : base(code + ": " + message) { }
         public TimeSpan? TimeDifference { get; set; }
     }
 

@@ -3,7 +3,6 @@ namespace Microsoft.WindowsCE.Forms
 {
     public enum HardwareKeys
     {
-        None = 0,
         ApplicationKey1 = 193,
         ApplicationKey2 = 194,
         ApplicationKey3 = 195,
