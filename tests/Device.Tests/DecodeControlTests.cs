@@ -56,20 +56,11 @@ namespace Device.Tests
                 Assert.Equal(6, scanner.Results[1].nLength);
                 Assert.Equal(Result.RESULT_ERR_NODECODE, scanner.Results[2].rResult);
                 Assert.Null(scanner.Results[2].pchMessage);
+                // the control shows the last barcode read with its code, aim and modifier, as asked
+                Assert.Equal("ITEM-7\r\nCodeID: c\r\nAimID: C\r\nModifier: 0", scanner.Text);
                 Assert.Contains("pdtdevice: SetLedStatus(DecodeFront, GREEN)", log);
                 Assert.Contains("coredll: PlaySound(\".\\beep.wav\"", log);
                 Assert.Contains("coredll: PlaySound(\".\\buzz.wav\"", log);
-            }
-        }
-
-        [Fact]
-        public void ADecodeShowsItsTextWithTheCodeAimAndModifierAsAsked()
-        {
-            ScanFile("12345678");
-            using (var scanner = new Scanner { CodeIDDisplay = true, AimIDDisplay = true, ModifierDisplay = true })
-            {
-                scanner.ScanBarcode();
-                Assert.Equal("12345678\r\nCodeID: e\r\nAimID: E\r\nModifier: 4", scanner.Text);
             }
         }
 
