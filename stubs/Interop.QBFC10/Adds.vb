@@ -182,7 +182,7 @@ Namespace Interop.QBFC10
                                   New XElement("ReminderDate", now.Substring(0, 10)), New XElement("IsDone", "false"))
             c.Root.Add(t)
             c.Save()
-            Return IResponse.Ok(New IToDoRet(t))
+            Return IResponse.Ok(Nothing)
         End Function
     End Class
 

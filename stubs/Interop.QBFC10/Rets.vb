@@ -222,22 +222,13 @@ Namespace Interop.QBFC10
     End Class
 #End Region
 
-#Region "Item receipts and to-dos (answers to the adds)"
+#Region "Item receipts (the answer to their add)"
     Public Class IItemReceiptRet
         Inherits QBRet
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
         Public ReadOnly Property TxnID As IQBIDType = Id("TxnID")
-    End Class
-
-    Public Class IToDoRet
-        Inherits QBRet
-        Friend Sub New(ByVal e As XElement)
-            MyBase.New(e)
-        End Sub
-        Public ReadOnly Property ListID As IQBIDType = Id("ListID")
-        Public ReadOnly Property Notes As IQBStringType = Str("Notes")
     End Class
 #End Region
 
@@ -268,8 +259,6 @@ Namespace Interop.QBFC10
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property ListID As IQBIDType = Id("ListID")
-        Public ReadOnly Property Name As IQBStringType = Str("Name")
         Public ReadOnly Property FullName As IQBStringType = Str("FullName")
         Public ReadOnly Property AccountNumber As IQBStringType = Str("AccountNumber")
     End Class
@@ -280,8 +269,6 @@ Namespace Interop.QBFC10
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property ListID As IQBIDType = Id("ListID")
-        Public ReadOnly Property Name As IQBStringType = Str("Name")
         Public ReadOnly Property FullName As IQBStringType = Str("FullName")
         Public ReadOnly Property UnitOfMeasureSetRef As IQBBaseRef = Ref("UnitOfMeasureSetRef")
         Public ReadOnly Property DataExtRetList As IDataExtRetList = DataExt()
@@ -377,7 +364,6 @@ Namespace Interop.QBFC10
         Friend Sub New(ByVal e As XElement)
             MyBase.New(e)
         End Sub
-        Public ReadOnly Property ListID As IQBIDType = Id("ListID")
         Public ReadOnly Property Name As IQBStringType = Str("Name")
         Public ReadOnly Property BaseUnit As IBaseUnit = If(E.Element("BaseUnit") Is Nothing, Nothing, New IBaseUnit(E.Element("BaseUnit")))
         Public ReadOnly Property RelatedUnitList As IRelatedUnitList =

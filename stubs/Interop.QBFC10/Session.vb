@@ -10,9 +10,6 @@ Namespace Interop.QBFC10
         Private m_connected As Boolean
         Private m_company As QBCompany
 
-        Public Sub OpenConnection(ByVal appID As String, ByVal appName As String)
-            m_connected = True
-        End Sub
         Public Sub OpenConnection2(ByVal appID As String, ByVal appName As String, ByVal connType As ENConnectionType)
             m_connected = True
         End Sub
@@ -111,7 +108,7 @@ Namespace Interop.QBFC10
     ''' <summary>
     ''' StatusCode 0 is success, 1 is "no records", 500 names the TxnID that was not found in double
     ''' quotes in StatusMessage, and every other code is an error told by StatusMessage. Detail
-    ''' holds the answer: a Ret list for queries, the new Ret for adds.
+    ''' holds the answer: a Ret list for queries, the new Ret for item receipt and invoice adds.
     ''' </summary>
     Public Class IResponse
         Public ReadOnly Property StatusCode As Integer

@@ -5,7 +5,7 @@ Namespace Interop.QBFC10
     Public MustInherit Class QBValueBase
         Friend MustOverride Sub SetText(ByVal text As String)
         Friend MustOverride Function GetText() As String
-        Public MustOverride Function IsSet() As Boolean
+        Friend MustOverride Function IsSet() As Boolean
     End Class
 
     ''' <summary>A value of a request or a response. GetValue on a value that was never set throws.</summary>
@@ -22,7 +22,7 @@ Namespace Interop.QBFC10
             m_value = val
             m_set = True
         End Sub
-        Public Overrides Function IsSet() As Boolean
+        Friend Overrides Function IsSet() As Boolean
             Return m_set
         End Function
         Friend Function GetAsString() As String
@@ -114,58 +114,21 @@ Namespace Interop.QBFC10
 
     ''' <summary>Account types; the company file writes them without the "at" prefix.</summary>
     Public Enum ENAccountType
-        atAccountsPayable
         atAccountsReceivable
-        atBank
-        atCostOfGoodsSold
-        atCreditCard
-        atEquity
-        atExpense
-        atFixedAsset
-        atIncome
-        atLongTermLiability
-        atNonPosting
-        atOtherAsset
-        atOtherCurrentAsset
-        atOtherCurrentLiability
-        atOtherExpense
-        atOtherIncome
     End Enum
 
-    ''' <summary>Transaction types the display request opens; the parts pass 15 (purchase order) and 17 (sales order).</summary>
+    ''' <summary>Transaction types the display request opens, under the numbers that the parts pass.</summary>
     Public Enum ENTxnDisplayModTxnType
-        tdmttBill
-        tdmttBillPaymentCheck
-        tdmttBillPaymentCreditCard
-        tdmttBuildAssembly
-        tdmttCharge
-        tdmttCheck
-        tdmttCreditCardCharge
-        tdmttCreditCardCredit
-        tdmttCreditMemo
-        tdmttDeposit
-        tdmttEstimate
-        tdmttInventoryAdjustment
-        tdmttInvoice
-        tdmttItemReceipt
-        tdmttJournalEntry
-        tdmttPurchaseOrder
-        tdmttReceivePayment
-        tdmttSalesOrder
-        tdmttSalesReceipt
-        tdmttVendorCredit
+        tdmttInvoice = 12
+        tdmttPurchaseOrder = 15
+        tdmttSalesOrder = 17
     End Enum
 
     Public Enum ENConnectionType
-        ctUnknown
         ctLocalQBD
-        ctRemoteQBD
-        ctLocalQBDLaunchUI
     End Enum
 
     Public Enum ENOpenMode
-        omSingleUser
-        omMultiUser
         omDontCare
     End Enum
 
