@@ -465,7 +465,7 @@ Public Class FrmScan
         End If
     End Sub
 
-    Private Sub StateAdd(ByVal scanRow As ScanData.DETAILTOTALRow, ByVal qty As Decimal)
+    Friend Shared Sub StateAdd(ByVal scanRow As ScanData.DETAILTOTALRow, ByVal qty As Decimal)
         ' qty is written with default formatting and read back with CType to Double during replay.
         WriteState(vbNewLine & "SC" & ControlChars.Tab & scanRow.NAME & ControlChars.Tab & qty & ControlChars.Tab & Base.CurrentSite & ControlChars.Tab & Base.CurrentBin)
     End Sub

@@ -305,7 +305,7 @@ Public Class FrmScanKeys
                 scanRow.CNT += qty
 
                 Data.DETAIL.AddScan(scanRow, qty, CurrentSite, CurrentBin)
-                FrmScan.WriteState(vbNewLine & "SC" & vbTab & scanRow.NAME & vbTab & qty & vbTab & CurrentSite & vbTab & CurrentBin)
+                FrmScan.StateAdd(scanRow, qty)
                 ' An over-count only warns; the count has already been stored.
                 If scanRow.CNT > scanRow.QTY Then
                     MsgBox("Qty is Over", MsgBoxStyle.Information, "Scan")
