@@ -157,11 +157,6 @@ Namespace Interop.QBFC10
         Private Sub Load()
             Doc = XDocument.Load(m_path)
             m_stamp = IO.File.GetLastWriteTimeUtc(m_path)
-            ' A list entry given only a FullName gets its Name, the part after the last colon.
-            For Each x As XElement In Root.Elements()
-                Dim full As String = QBXml.Text(x, "FullName")
-                If full IsNot Nothing AndAlso x.Element("Name") Is Nothing Then x.Element("FullName").AddBeforeSelf(New XElement("Name", full.Substring(full.LastIndexOf(":"c) + 1)))
-            Next
         End Sub
         ''' <summary>Reads the file again when another program changed it.</summary>
         Friend Sub Refresh()
