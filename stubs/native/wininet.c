@@ -170,7 +170,7 @@ static struct curl_slist *ascii_type(Handle *s, int flags)
     return q;
 }
 
-/* Sends one FTP command (MKD, DELE) on the session. */
+/* Sends one FTP command (MKD, RMD, DELE) on the session. */
 static CURLcode command(Handle *s, const char *verb, const char *path)
 {
     char abs[1024], url[1200], cmd[1100];
@@ -561,7 +561,7 @@ int FtpPutFileW(void *h, const uint16_t *local, const uint16_t *remote, int flag
     return ok;
 }
 
-/* --- delete and create directory --------------------------------------------------------- */
+/* --- delete, create and remove directory ------------------------------------------------- */
 
 static int run_command(const char *name, const char *verb, void *h, const char *path)
 {
@@ -586,3 +586,5 @@ int FtpDeleteFileA(void *h, const char *name) { return run_command("FtpDeleteFil
 int FtpDeleteFileW(void *h, const uint16_t *name) { return run_command_w("FtpDeleteFileW", "DELE", h, name); }
 int FtpCreateDirectoryA(void *h, const char *dir) { return run_command("FtpCreateDirectoryA", "MKD", h, dir); }
 int FtpCreateDirectoryW(void *h, const uint16_t *dir) { return run_command_w("FtpCreateDirectoryW", "MKD", h, dir); }
+int FtpRemoveDirectoryA(void *h, const char *dir) { return run_command("FtpRemoveDirectoryA", "RMD", h, dir); }
+int FtpRemoveDirectoryW(void *h, const uint16_t *dir) { return run_command_w("FtpRemoveDirectoryW", "RMD", h, dir); }
