@@ -1,6 +1,5 @@
 Module StartupModule
 
-    <STAThread>
     Sub Main()
         ' The count includes this process, so more than one means another copy is already running.
         If Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName).Length > 1 Then 'Means some other process running with same name

@@ -1,5 +1,5 @@
 /* Stand-in for the coredll.dll functions of the handheld program (platform type, battery, named
- * mutex, message text, mouse input): answers from this Linux machine and writes one line per call
+ * mutex, message text): answers from this Linux machine and writes one line per call
  * to standard error. Strings arrive as UTF-8 (the callers marshal them as ANSI). */
 #include <errno.h>
 #include <fcntl.h>
@@ -85,9 +85,4 @@ int FormatMessageW(int flags, void *src, int id, int lang, char *buf, int size, 
 {
     fprintf(stderr, "coredll: FormatMessageW(%d) = 0\n", id);
     return 0;
-}
-
-void mouse_event(int flags, int dx, int dy, int data, intptr_t extra)
-{
-    fprintf(stderr, "coredll: mouse_event(0x%x, %d, %d)\n", flags, dx, dy);
 }

@@ -1,5 +1,5 @@
 /* Stand-in for the handheld's barcode decoder DLL (decoder.dll) and its device functions
- * (pdtdevice.dll: LEDs, front speaker, device check, serial number).
+ * (pdtdevice.dll: LEDs, front speaker, serial number).
  * The barcodes it "sees" are the lines of the text file named by LANLETIX_SCANS, read one per
  * scan in order; when none is left a scan answers no-decode. LED, aimer and speaker calls are
  * kept. An asynchronous scan runs on its own thread and posts message 14055 to the window it
@@ -258,12 +258,6 @@ int SetLedStatus(int led, int flags)
 int PlayFrontSpeaker(int frequency, int ms)
 {
     fprintf(stderr, "pdtdevice: PlayFrontSpeaker(%d Hz, %d ms)\n", frequency, ms);
-    return 1;
-}
-
-int IsValidDevice(void)
-{
-    fprintf(stderr, "pdtdevice: IsValidDevice = 1\n");
     return 1;
 }
 

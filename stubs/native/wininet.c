@@ -2,8 +2,8 @@
  * A session (InternetConnect) logs in at once and keeps its own current directory; each call
  * then runs one libcurl request on the session's handle, which keeps the connection open.
  * Listings use MLSD. Local file names are Windows paths: "\" is read as "/".
- * The A forms take UTF-8 strings, the W forms UTF-16; a failed call leaves its Win32 error code
- * in errno, where Mono's SetLastError reads it. Each call writes one line to standard error. */
+ * The A forms, which Ftp.vb calls here, take UTF-8 strings; a failed call leaves its Win32 error
+ * code in errno, where Mono's SetLastError reads it. Each call writes one line to standard error. */
 #include <curl/curl.h>
 #include <errno.h>
 #include <fnmatch.h>
@@ -61,43 +61,6 @@ static int win_error(CURLcode rc)
 }
 
 /* --- strings ------------------------------------------------------------------------------ */
-
-static char *from_wide(const uint16_t *w)
-{
-    if (!w) return NULL;
-    size_t n = 0;
-    while (w[n]) n++;
-    char *s = malloc(n * 3 + 1), *o = s;
-    for (size_t i = 0; i < n; i++) {
-        uint32_t c = w[i];
-        if (c >= 0xD800 && c < 0xDC00 && w[i + 1] >= 0xDC00 && w[i + 1] < 0xE000)
-            c = 0x10000 + ((c - 0xD800) << 10) + (w[++i] - 0xDC00);
-        if (c < 0x80) *o++ = c;
-        else if (c < 0x800) { *o++ = 0xC0 | c >> 6; *o++ = 0x80 | (c & 0x3F); }
-        else if (c < 0x10000) { *o++ = 0xE0 | c >> 12; *o++ = 0x80 | (c >> 6 & 0x3F); *o++ = 0x80 | (c & 0x3F); }
-        else { *o++ = 0xF0 | c >> 18; *o++ = 0x80 | (c >> 12 & 0x3F); *o++ = 0x80 | (c >> 6 & 0x3F); *o++ = 0x80 | (c & 0x3F); }
-    }
-    *o = 0;
-    return s;
-}
-
-/* Writes UTF-8 s as UTF-16 into w (room for max units, the terminator included); returns the
- * units written before the terminator. */
-static size_t to_wide(const char *s, uint16_t *w, size_t max)
-{
-    const unsigned char *p = (const unsigned char *)s;
-    size_t n = 0;
-    while (*p && n + 1 < max) {
-        uint32_t c = *p++;
-        if (c >= 0xF0) { c = (c & 7) << 18 | (p[0] & 0x3F) << 12 | (p[1] & 0x3F) << 6 | (p[2] & 0x3F); p += 3; }
-        else if (c >= 0xE0) { c = (c & 15) << 12 | (p[0] & 0x3F) << 6 | (p[1] & 0x3F); p += 2; }
-        else if (c >= 0xC0) { c = (c & 31) << 6 | (p[0] & 0x3F); p += 1; }
-        if (c >= 0x10000 && n + 2 < max) { c -= 0x10000; w[n++] = 0xD800 + (c >> 10); w[n++] = 0xDC00 + (c & 0x3FF); }
-        else if (c < 0x10000) w[n++] = c;
-    }
-    w[n] = 0;
-    return n;
-}
 
 static const char *shown(const char *s) { return s ? s : "(null)"; }
 
@@ -188,7 +151,7 @@ static CURLcode command(Handle *s, const char *verb, const char *path)
 
 /* --- InternetOpen, InternetConnect, InternetCloseHandle ----------------------------------- */
 
-static void *internet_open(const char *agent)
+void *InternetOpenA(const char *agent, int access, const char *proxy, const char *bypass, int flags)
 {
     static int init;
     if (!init) init = curl_global_init(CURL_GLOBAL_DEFAULT) == CURLE_OK;
@@ -199,20 +162,8 @@ static void *internet_open(const char *agent)
     return h;
 }
 
-void *InternetOpenA(const char *agent, int access, const char *proxy, const char *bypass, int flags)
-{
-    return internet_open(agent);
-}
-
-void *InternetOpenW(const uint16_t *agent, int access, const uint16_t *proxy, const uint16_t *bypass, int flags)
-{
-    char *a = from_wide(agent);
-    void *h = internet_open(a);
-    free(a);
-    return h;
-}
-
-static void *internet_connect(void *inet, const char *server, int port, const char *user, const char *pwd, int flags)
+void *InternetConnectA(void *inet, const char *server, int port, const char *user, const char *pwd,
+                       int service, int flags, int *context)
 {
     Handle *s = NULL;
     int err = ERROR_INVALID_HANDLE;
@@ -249,21 +200,6 @@ static void *internet_connect(void *inet, const char *server, int port, const ch
     return s;
 }
 
-void *InternetConnectA(void *inet, const char *server, int port, const char *user, const char *pwd,
-                       int service, int flags, int *context)
-{
-    return internet_connect(inet, server, port, user, pwd, flags);
-}
-
-void *InternetConnectW(void *inet, const uint16_t *server, int port, const uint16_t *user,
-                       const uint16_t *pwd, int service, int flags, int *context)
-{
-    char *a = from_wide(server), *b = from_wide(user), *c = from_wide(pwd);
-    void *h = internet_connect(inet, a, port, b, c, flags);
-    free(a); free(b); free(c);
-    return h;
-}
-
 int InternetCloseHandle(void *h)
 {
     Handle *p = h;
@@ -280,7 +216,7 @@ int InternetCloseHandle(void *h)
 
 /* --- current directory ------------------------------------------------------------------- */
 
-static int set_dir(void *h, const char *dir)
+int FtpSetCurrentDirectoryA(void *h, const char *dir)
 {
     Handle *s = handle_of(h, H_SESSION);
     CURLcode rc = CURLE_OK;
@@ -301,37 +237,23 @@ static int set_dir(void *h, const char *dir)
     return ok;
 }
 
-int FtpSetCurrentDirectoryA(void *h, const char *dir) { return set_dir(h, dir); }
-
-int FtpSetCurrentDirectoryW(void *h, const uint16_t *dir)
-{
-    char *a = from_wide(dir);
-    int ok = set_dir(h, a);
-    free(a);
-    return ok;
-}
-
-static int get_dir(void *h, void *buf, int *len, int wide)
+int FtpGetCurrentDirectoryA(void *h, char *buf, int *len)
 {
     Handle *s = handle_of(h, H_SESSION);
     int ok = 0, err = ERROR_INVALID_HANDLE;
     if (s && buf && len) {
-        uint16_t w[1024];
-        size_t need = (wide ? to_wide(s->cwd, w, 1024) : strlen(s->cwd)) + 1;
+        size_t need = strlen(s->cwd) + 1;
         if ((size_t)*len < need) err = ERROR_INSUFFICIENT_BUFFER;
         else {
-            memcpy(buf, wide ? (void *)w : (void *)s->cwd, need * (wide ? 2 : 1));
+            memcpy(buf, s->cwd, need);
             ok = 1;
         }
         *len = ok ? (int)need - 1 : (int)need;
     }
-    fprintf(stderr, "wininet: FtpGetCurrentDirectory%s() = %d \"%s\"\n", wide ? "W" : "A", ok, s ? s->cwd : "");
+    fprintf(stderr, "wininet: FtpGetCurrentDirectoryA() = %d \"%s\"\n", ok, s ? s->cwd : "");
     if (!ok) errno = err;
     return ok;
 }
-
-int FtpGetCurrentDirectoryA(void *h, char *buf, int *len) { return get_dir(h, buf, len, 0); }
-int FtpGetCurrentDirectoryW(void *h, uint16_t *buf, int *len) { return get_dir(h, buf, len, 1); }
 
 /* --- find first / next --------------------------------------------------------------------- */
 
@@ -373,26 +295,21 @@ static int parse_mlsd(char *line, const char *pattern, Entry *e)
     return 1;
 }
 
-/* Fills a WIN32_FIND_DATA: the A layout (name at 44, 260 bytes), or the Windows CE W layout
- * (name at 40, UTF-16), its name cut to keep the record within 512 bytes. */
-static void fill(unsigned char *d, Entry *e, int wide)
+/* Fills a WIN32_FIND_DATA in the A layout (name at 44, 260 bytes). */
+static void fill(unsigned char *d, Entry *e)
 {
     uint32_t attr = e->dir ? 0x10 : 0x80;
     uint64_t ft = e->mtime ? ((uint64_t)e->mtime + 11644473600ULL) * 10000000ULL : 0;
     uint32_t hi = (uint32_t)(e->size >> 32), lo = (uint32_t)e->size;
-    memset(d, 0, wide ? 512 : 318);
+    memset(d, 0, 318);
     memcpy(d, &attr, 4);
     for (int i = 0; i < 3; i++) memcpy(d + 4 + 8 * i, &ft, 8);
     memcpy(d + 28, &hi, 4);
     memcpy(d + 32, &lo, 4);
-    if (wide) {
-        uint16_t w[236];
-        size_t n = to_wide(e->name, w, 236);
-        memcpy(d + 40, w, (n + 1) * 2);
-    } else snprintf((char *)d + 44, 260, "%s", e->name);
+    snprintf((char *)d + 44, 260, "%s", e->name);
 }
 
-static void *find_first(void *h, const char *search, void *data, int wide)
+void *FtpFindFirstFileA(void *h, const char *search, void *data, int flags, int *context)
 {
     Handle *s = handle_of(h, H_SESSION), *f = NULL;
     int err = ERROR_INVALID_HANDLE;
@@ -420,47 +337,31 @@ static void *find_first(void *h, const char *search, void *data, int wide)
                 f->entries = realloc(f->entries, (f->count + 1) * sizeof(Entry));
                 f->count += parse_mlsd(line, pattern, &f->entries[f->count]);
             }
-            if (f->count) fill(data, &f->entries[f->next++], wide);
+            if (f->count) fill(data, &f->entries[f->next++]);
             else { free(f->entries); f->magic = 0; free(f); f = NULL; err = ERROR_NO_MORE_FILES; }
         }
         free(b.data);
     }
-    fprintf(stderr, "wininet: FtpFindFirstFile%s(\"%s\") = %p %d found%s%s\n", wide ? "W" : "A", shown(search),
+    fprintf(stderr, "wininet: FtpFindFirstFileA(\"%s\") = %p %d found%s%s\n", shown(search),
             (void *)f, f ? f->count : 0, rc ? " " : "", rc ? curl_easy_strerror(rc) : "");
     if (!f) errno = err;
     return f;
 }
 
-void *FtpFindFirstFileA(void *h, const char *search, void *data, int flags, int *context)
-{
-    return find_first(h, search, data, 0);
-}
-
-void *FtpFindFirstFileW(void *h, const uint16_t *search, void *data, int flags, int *context)
-{
-    char *a = from_wide(search);
-    void *f = find_first(h, a, data, 1);
-    free(a);
-    return f;
-}
-
-static int find_next(void *h, void *data, int wide)
+int InternetFindNextFileA(void *h, void *data)
 {
     Handle *f = handle_of(h, H_FIND);
     int ok = f && data && f->next < f->count;
-    if (ok) fill(data, &f->entries[f->next++], wide);
-    fprintf(stderr, "wininet: InternetFindNextFile%s(%p) = %d%s%s\n", wide ? "W" : "A", h, ok,
+    if (ok) fill(data, &f->entries[f->next++]);
+    fprintf(stderr, "wininet: InternetFindNextFileA(%p) = %d%s%s\n", h, ok,
             ok ? " " : "", ok ? f->entries[f->next - 1].name : "");
     if (!ok) errno = f ? ERROR_NO_MORE_FILES : ERROR_INVALID_HANDLE;
     return ok;
 }
 
-int InternetFindNextFileA(void *h, void *data) { return find_next(h, data, 0); }
-int InternetFindNextFileW(void *h, void *data) { return find_next(h, data, 1); }
-
 /* --- get and put ------------------------------------------------------------------------- */
 
-static int get_file(void *h, const char *remote, const char *local, int fail_if_exists, int flags)
+int FtpGetFileA(void *h, const char *remote, const char *local, int fail_if_exists, int attrs, int flags, int *context)
 {
     Handle *s = handle_of(h, H_SESSION);
     int err = ERROR_INVALID_HANDLE, ok = 0;
@@ -501,20 +402,7 @@ static int get_file(void *h, const char *remote, const char *local, int fail_if_
     return ok;
 }
 
-int FtpGetFileA(void *h, const char *remote, const char *local, int fail_if_exists, int attrs, int flags, int *context)
-{
-    return get_file(h, remote, local, fail_if_exists, flags);
-}
-
-int FtpGetFileW(void *h, const uint16_t *remote, const uint16_t *local, int fail_if_exists, int attrs, int flags, int *context)
-{
-    char *a = from_wide(remote), *b = from_wide(local);
-    int ok = get_file(h, a, b, fail_if_exists, flags);
-    free(a); free(b);
-    return ok;
-}
-
-static int put_file(void *h, const char *local, const char *remote, int flags)
+int FtpPutFileA(void *h, const char *local, const char *remote, int flags, int *context)
 {
     Handle *s = handle_of(h, H_SESSION);
     int err = ERROR_INVALID_HANDLE, ok = 0;
@@ -548,19 +436,6 @@ static int put_file(void *h, const char *local, const char *remote, int flags)
     return ok;
 }
 
-int FtpPutFileA(void *h, const char *local, const char *remote, int flags, int *context)
-{
-    return put_file(h, local, remote, flags);
-}
-
-int FtpPutFileW(void *h, const uint16_t *local, const uint16_t *remote, int flags, int *context)
-{
-    char *a = from_wide(local), *b = from_wide(remote);
-    int ok = put_file(h, a, b, flags);
-    free(a); free(b);
-    return ok;
-}
-
 /* --- delete, create and remove directory ------------------------------------------------- */
 
 static int run_command(const char *name, const char *verb, void *h, const char *path)
@@ -574,17 +449,6 @@ static int run_command(const char *name, const char *verb, void *h, const char *
     return ok;
 }
 
-static int run_command_w(const char *name, const char *verb, void *h, const uint16_t *path)
-{
-    char *a = from_wide(path);
-    int ok = run_command(name, verb, h, a);
-    free(a);
-    return ok;
-}
-
 int FtpDeleteFileA(void *h, const char *name) { return run_command("FtpDeleteFileA", "DELE", h, name); }
-int FtpDeleteFileW(void *h, const uint16_t *name) { return run_command_w("FtpDeleteFileW", "DELE", h, name); }
 int FtpCreateDirectoryA(void *h, const char *dir) { return run_command("FtpCreateDirectoryA", "MKD", h, dir); }
-int FtpCreateDirectoryW(void *h, const uint16_t *dir) { return run_command_w("FtpCreateDirectoryW", "MKD", h, dir); }
 int FtpRemoveDirectoryA(void *h, const char *dir) { return run_command("FtpRemoveDirectoryA", "RMD", h, dir); }
-int FtpRemoveDirectoryW(void *h, const uint16_t *dir) { return run_command_w("FtpRemoveDirectoryW", "RMD", h, dir); }
