@@ -7,7 +7,10 @@ static class Program
 {
     static int Main(string[] args)
     {
-        if (args.Length == 0 || args.Length % 2 != 0)
+        bool valid = args.Length > 0 && args.Length % 2 == 0;
+        for (int i = 0; valid && i < args.Length; i += 2)
+            valid = (args[i] == "wifi" || args[i] == "bluetooth") && (args[i + 1] == "on" || args[i + 1] == "off");
+        if (!valid)
         {
             Console.Error.WriteLine("usage: RadioExample.exe wifi|bluetooth on|off [...]");
             return 2;
