@@ -12,16 +12,40 @@ Namespace Verification
 
         Private Function HandheldMenu() As ToolStripMenuItem
             Dim m As New ToolStripMenuItem("Hand&held")
-            m.DropDownItems.Add("&Send to Handheld", Nothing, Sub(s, e) SendToHandheld())
-            m.DropDownItems.Add("&Receive from Handheld", Nothing, Sub(s, e) ReceiveFromHandheld())
-            m.DropDownItems.Add("Refresh &Details", Nothing, Sub(s, e) RefreshDetails())
+            m.DropDownItems.Add("&Send to Handheld", Nothing, AddressOf Send_Click)
+            m.DropDownItems.Add("&Receive from Handheld", Nothing, AddressOf Receive_Click)
+            m.DropDownItems.Add("Refresh &Details", Nothing, AddressOf RefreshDetails_Click)
             If m_base.IsCreateNewTxn(CByte(QBD.QBFileInfo(0).XmlMajor), CByte(QBD.QBFileInfo(0).XmlMinor)) Then
-                m.DropDownItems.Add("&Post " & m_base.NewTxnName & "s", Nothing, Sub(s, e) Post())
-                If m_base.TxnNeedsAccount Then m.DropDownItems.Add("Choose &Account...", Nothing, Sub(s, e) ChooseAccount())
+                m.DropDownItems.Add("&Post " & m_base.NewTxnName & "s", Nothing, AddressOf Post_Click)
+                If m_base.TxnNeedsAccount Then m.DropDownItems.Add("Choose &Account...", Nothing, AddressOf ChooseAccount_Click)
             End If
-            m.DropDownItems.Add("Handheld &Folder...", Nothing, Sub(s, e) ChooseFolder())
+            m.DropDownItems.Add("Handheld &Folder...", Nothing, AddressOf ChooseFolder_Click)
             Return m
         End Function
+
+        Private Sub Send_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            SendToHandheld()
+        End Sub
+
+        Private Sub Receive_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            ReceiveFromHandheld()
+        End Sub
+
+        Private Sub RefreshDetails_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            RefreshDetails()
+        End Sub
+
+        Private Sub Post_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            Post()
+        End Sub
+
+        Private Sub ChooseAccount_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            ChooseAccount()
+        End Sub
+
+        Private Sub ChooseFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            ChooseFolder()
+        End Sub
 
         ''' <summary>The handheld program's folder (setting Handheld/Path).</summary>
         Public Property HandheldFolder() As String
@@ -128,7 +152,7 @@ Namespace Verification
                     Dim isStatus As Boolean = name.Equals("LStat.txt", StringComparison.OrdinalIgnoreCase)
                     If Not isStatus AndAlso Not name.StartsWith("T") Then Continue For
                     ' A file of a transaction that is not loaded here (another program's) stays in Exports.
-                    Dim id As String = (File.ReadLines(f).FirstOrDefault & vbTab & vbTab).Split(ControlChars.Tab)(1)
+                    Dim id As String = (File.ReadAllText(f) & vbTab & vbTab).Split(ControlChars.Tab)(1)
                     If Not isStatus AndAlso QBD.Transaction.Select("TxnID = '" & id.Replace("'", "''") & "'").Length = 0 Then Continue For
                     Dim dest As String = Path.Combine(received, name)
                     If File.Exists(dest) Then File.Delete(dest)
@@ -256,15 +280,20 @@ Namespace Verification
     Public Class AccountDialog
         Inherits Form
 
-        Public ReadOnly Accounts As New ComboBox With {.Dock = DockStyle.Top, .DropDownStyle = ComboBoxStyle.DropDownList}
+        Public ReadOnly Accounts As New ComboBox
 
         Public Sub New(ByVal list As List(Of AccountBaseClass.Account))
             ClientSize = New Size(320, 70)
             FormBorderStyle = FormBorderStyle.FixedDialog
             StartPosition = FormStartPosition.CenterParent
+            Accounts.Dock = DockStyle.Top
+            Accounts.DropDownStyle = ComboBoxStyle.DropDownList
             Accounts.Items.AddRange(list.ToArray)
             If Accounts.Items.Count > 0 Then Accounts.SelectedIndex = 0
-            Dim ok As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Dock = DockStyle.Bottom}
+            Dim ok As New Button
+            ok.Text = "OK"
+            ok.DialogResult = DialogResult.OK
+            ok.Dock = DockStyle.Bottom
             Controls.Add(ok)
             Controls.Add(Accounts)
             AcceptButton = ok

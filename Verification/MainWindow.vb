@@ -31,12 +31,12 @@ Namespace Verification
 
             Dim menu As New MenuStrip
             Dim file As New ToolStripMenuItem("&File")
-            file.DropDownItems.Add("E&xit", Nothing, Sub(s, e) Close())
+            file.DropDownItems.Add("E&xit", Nothing, AddressOf Exit_Click)
             Dim txn As New ToolStripMenuItem("&" & base.TxnLong)
-            txn.DropDownItems.Add("&Show in QuickBooks", Nothing, Sub(s, e) ShowSelected())
+            txn.DropDownItems.Add("&Show in QuickBooks", Nothing, AddressOf ShowSelected)
             base.SetUpPrintMenus(PrintMenu, AddressOf PrintClick)
             Dim help As New ToolStripMenuItem("&Help")
-            Dim helpItem As New ToolStripMenuItem(base.ProgramName & " &Help", Nothing, Sub(s, e) base.ShowHelp(Me, "Main"))
+            Dim helpItem As New ToolStripMenuItem(base.ProgramName & " &Help", Nothing, AddressOf Help_Click)
             helpItem.ShortcutKeys = Keys.F1
             help.DropDownItems.Add(helpItem)
             menu.Items.AddRange(New ToolStripItem() {file, txn, PrintMenu, HandheldMenu(), help})
@@ -49,10 +49,14 @@ Namespace Verification
             ToDate.Width = 110
             FromDate.Format = DateTimePickerFormat.Short
             ToDate.Format = DateTimePickerFormat.Short
-            Dim byDate As New Button With {.Text = "Get by Date", .AutoSize = True}
-            AddHandler byDate.Click, Sub(s, e) LoadByDate(FromDate.Value.Date, ToDate.Value.Date)
-            Dim byRefN As New Button With {.Text = "Get by Ref #", .AutoSize = True}
-            AddHandler byRefN.Click, Sub(s, e) LoadByRefN(FromRefN.Text.Trim, ToRefN.Text.Trim)
+            Dim byDate As New Button
+            byDate.Text = "Get by Date"
+            byDate.AutoSize = True
+            AddHandler byDate.Click, AddressOf ByDate_Click
+            Dim byRefN As New Button
+            byRefN.Text = "Get by Ref #"
+            byRefN.AutoSize = True
+            AddHandler byRefN.Click, AddressOf ByRefN_Click
             bar.Controls.AddRange(New Control() {Caption("Modified from"), FromDate, Caption("to"), ToDate, byDate,
                                                  Caption(base.TxnShort & " # from"), FromRefN, Caption("to"), ToRefN, byRefN})
 
@@ -67,7 +71,7 @@ Namespace Verification
             AddColumn(Transactions, "ItemCount", "Items")
             AddColumn(Transactions, "TotalAmount", "Total")
             AddColumn(Transactions, "Status", "Status")
-            AddHandler Transactions.SelectionChanged, Sub(s, e) ShowLines()
+            AddHandler Transactions.SelectionChanged, AddressOf Transactions_SelectionChanged
 
             SetUpGrid(Lines, m_lineView)
             AddColumn(Lines, "Name", "Item")
@@ -80,7 +84,9 @@ Namespace Verification
             AddColumn(Lines, "Location", "Location")
             AddColumn(Lines, "Barcode", "Barcode")
 
-            Dim split As New SplitContainer With {.Dock = DockStyle.Fill, .Orientation = Orientation.Horizontal}
+            Dim split As New SplitContainer
+            split.Dock = DockStyle.Fill
+            split.Orientation = Orientation.Horizontal
             split.Panel1.Controls.Add(Transactions)
             split.Panel2.Controls.Add(Lines)
             Controls.Add(split)
@@ -91,7 +97,11 @@ Namespace Verification
         End Sub
 
         Private Shared Function Caption(ByVal text As String) As Label
-            Return New Label With {.Text = text, .AutoSize = True, .Padding = New Padding(0, 6, 0, 0)}
+            Dim l As New Label
+            l.Text = text
+            l.AutoSize = True
+            l.Padding = New Padding(0, 6, 0, 0)
+            Return l
         End Function
 
         Private Shared Sub SetUpGrid(ByVal g As DataGridView, ByVal view As DataView)
@@ -105,8 +115,27 @@ Namespace Verification
         End Sub
 
         Private Shared Sub AddColumn(ByVal g As DataGridView, ByVal column As String, ByVal header As String)
-            Dim c As New DataGridViewTextBoxColumn With {.DataPropertyName = column, .HeaderText = header, .Name = column}
+            Dim c As New DataGridViewTextBoxColumn
+            c.DataPropertyName = column
+            c.HeaderText = header
+            c.Name = column
             g.Columns.Add(c)
+        End Sub
+
+        Private Sub Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            Close()
+        End Sub
+
+        Private Sub Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            m_base.ShowHelp(Me, "Main")
+        End Sub
+
+        Private Sub ByDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            LoadByDate(FromDate.Value.Date, ToDate.Value.Date)
+        End Sub
+
+        Private Sub ByRefN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            LoadByRefN(FromRefN.Text.Trim, ToRefN.Text.Trim)
         End Sub
 
         ''' <summary>Loads the transactions modified in the range in place of those loaded.</summary>
@@ -136,6 +165,10 @@ Namespace Verification
             Next
             If Transactions.Rows.Count > 0 AndAlso Transactions.SelectedRows.Count = 0 Then Transactions.Rows(0).Selected = True
             ShowCounts()
+            ShowLines()
+        End Sub
+
+        Private Sub Transactions_SelectionChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
             ShowLines()
         End Sub
 
@@ -185,7 +218,7 @@ Namespace Verification
             End Using
         End Sub
 
-        Private Sub ShowSelected()
+        Private Sub ShowSelected(ByVal sender As System.Object, ByVal e As System.EventArgs)
             Dim sel As List(Of QBData.TransactionRow) = SelectedTxns()
             If sel.Count > 0 Then m_base.ShowInQuickBooks(sel(0).TxnID, QBD)
         End Sub

@@ -190,7 +190,11 @@ Namespace QBAccountBase
             For Each v As IQBStringType In New IQBStringType() {addr.Addr1, addr.Addr2, addr.Addr3, addr.Addr4, addr.Addr5}
                 If v IsNot Nothing Then lines.Add(v.GetValue)
             Next
-            Dim city As String = String.Join(" ", (From v In New IQBStringType() {addr.City, addr.State, addr.PostalCode} Where v IsNot Nothing Select v.GetValue).ToArray)
+            Dim parts As New List(Of String)
+            For Each v As IQBStringType In New IQBStringType() {addr.City, addr.State, addr.PostalCode}
+                If v IsNot Nothing Then parts.Add(v.GetValue)
+            Next
+            Dim city As String = String.Join(" ", parts.ToArray)
             If addr.City IsNot Nothing AndAlso (addr.State IsNot Nothing OrElse addr.PostalCode IsNot Nothing) Then city = city.Insert(addr.City.GetValue.Length, ",")
             If city <> String.Empty Then lines.Add(city)
             If addr.Country IsNot Nothing AndAlso addr.Country.GetValue <> country Then lines.Add(addr.Country.GetValue)

@@ -38,10 +38,8 @@ Namespace Verification
         ''' <summary>A table whose rows are of type R.</summary>
         Public MustInherit Class QBTable(Of R As DataRow)
             Inherits DataTable
-            Private ReadOnly m_make As Func(Of DataRowBuilder, R)
-            Protected Sub New(ByVal name As String, ByVal make As Func(Of DataRowBuilder, R))
+            Protected Sub New(ByVal name As String)
                 MyBase.New(name)
-                m_make = make
             End Sub
             Default Public ReadOnly Property Item(ByVal index As Integer) As R
                 Get
@@ -50,9 +48,6 @@ Namespace Verification
             End Property
             Protected Overrides Function GetRowType() As Type
                 Return GetType(R)
-            End Function
-            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-                Return m_make(builder)
             End Function
             Protected Function Find(ByVal ParamArray keys() As Object) As R
                 Return CType(Rows.Find(keys), R)
@@ -102,9 +97,12 @@ Namespace Verification
         Public Class QBFileInfoDataTable
             Inherits QBTable(Of QBFileInfoRow)
             Public Sub New()
-                MyBase.New("QBFileInfo", Function(b) New QBFileInfoRow(b))
+                MyBase.New("QBFileInfo")
                 AddColumns(Me, "Country", S, "XmlMajor", GetType(Short), "XmlMinor", GetType(Short))
             End Sub
+            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
+                Return New QBFileInfoRow(builder)
+            End Function
         End Class
 
         Public Class QBFileInfoRow
@@ -141,11 +139,14 @@ Namespace Verification
         Public Class TransactionDataTable
             Inherits QBTable(Of TransactionRow)
             Public Sub New()
-                MyBase.New("Transaction", Function(b) New TransactionRow(b))
+                MyBase.New("Transaction")
                 AddColumns(Me, "TxnID", S, "RefN", S, "Name", S, "_Class", S, "ModDate", T, "DDate", T, "DueDate", T,
                            "Address1", S, "Address2", S, "ShipMethod", S, "Memo", S, "Msg", S, "IsToBePrinted", B,
                            "IsClosed", B, "ItemCount", D, "TotalAmount", D, "Other", S, "PON", S, "Status", S)
             End Sub
+            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
+                Return New TransactionRow(builder)
+            End Function
             Public Function NewTransactionRow() As TransactionRow
                 Return CType(NewRow(), TransactionRow)
             End Function
@@ -309,12 +310,15 @@ Namespace Verification
         Public Class TxnLineDataTable
             Inherits QBTable(Of TxnLineRow)
             Public Sub New()
-                MyBase.New("TxnLine", Function(b) New TxnLineRow(b))
+                MyBase.New("TxnLine")
                 AddColumns(Me, "TxnID", S, "Name", S, "Type", S, "Status", GetType(Integer), "LineQty", D, "PrevQty", D,
                            "ScanQty", D, "RemQty", D, "HasSerial", B, "HasLot", B, "Unit", S, "Conversion", D,
                            "Description", S, "Location", S, "Barcode", S, "Other1", S, "Other2", S, "IsClosed", B)
                 Columns("Status").DefaultValue = StatusType.Open
             End Sub
+            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
+                Return New TxnLineRow(builder)
+            End Function
             Public Function NewTxnLineRow() As TxnLineRow
                 Return CType(NewRow(), TxnLineRow)
             End Function
@@ -469,10 +473,13 @@ Namespace Verification
         Public Class ItemListDataTable
             Inherits QBTable(Of ItemListRow)
             Public Sub New()
-                MyBase.New("ItemList", Function(b) New ItemListRow(b))
+                MyBase.New("ItemList")
                 AddColumns(Me, "Name", S, "Type", S, "UOM", S, "Serial", B, "Lot", B)
                 PrimaryKey = New DataColumn() {Columns("Name")}
             End Sub
+            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
+                Return New ItemListRow(builder)
+            End Function
             Public Function FindByName(ByVal Name As String) As ItemListRow
                 Return Find(Name)
             End Function
@@ -513,10 +520,13 @@ Namespace Verification
         Public Class UOMDataTable
             Inherits QBTable(Of UOMRow)
             Public Sub New()
-                MyBase.New("UOM", Function(b) New UOMRow(b))
+                MyBase.New("UOM")
                 AddColumns(Me, "ListID", S, "UnitName", S, "Abbreviation", S, "Ratio", D)
                 PrimaryKey = New DataColumn() {Columns("ListID"), Columns("UnitName")}
             End Sub
+            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
+                Return New UOMRow(builder)
+            End Function
             ''' <summary>ListID holds the unit set's full name, the key the lines and items give.</summary>
             Public Function FindByListIDUnitName(ByVal ListID As String, ByVal UnitName As String) As UOMRow
                 Return Find(ListID, UnitName)
@@ -549,10 +559,13 @@ Namespace Verification
         Public Class DiscountItemsDataTable
             Inherits QBTable(Of DiscountItemsRow)
             Public Sub New()
-                MyBase.New("DiscountItems", Function(b) New DiscountItemsRow(b))
+                MyBase.New("DiscountItems")
                 AddColumns(Me, "Name", S)
                 PrimaryKey = New DataColumn() {Columns("Name")}
             End Sub
+            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
+                Return New DiscountItemsRow(builder)
+            End Function
             Public Function FindByName(ByVal Name As String) As DiscountItemsRow
                 Return Find(Name)
             End Function
@@ -569,10 +582,13 @@ Namespace Verification
         Public Class UpdateDataTable
             Inherits QBTable(Of UpdateRow)
             Public Sub New()
-                MyBase.New("Update", Function(b) New UpdateRow(b))
+                MyBase.New("Update")
                 AddColumns(Me, "Selected", B, "Who", S, "TxnID", S, "_Item", S, "RefN", S, "Entity", S, "Qty", D)
                 Columns("Selected").DefaultValue = False
             End Sub
+            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
+                Return New UpdateRow(builder)
+            End Function
         End Class
 
         Public Class UpdateRow
@@ -618,11 +634,14 @@ Namespace Verification
         Public Class LineDetailDataDataTable
             Inherits QBTable(Of LineDetailDataRow)
             Public Sub New()
-                MyBase.New("LineDetailData", Function(b) New LineDetailDataRow(b))
+                MyBase.New("LineDetailData")
                 AddColumns(Me, "TxnID", S, "RefN", S, "Entity", S, "_Class", S, "TxnDeleted", B, "Who", S, "_Item", S,
                            "Detail", S, "Qty", D)
                 Columns("TxnDeleted").DefaultValue = False
             End Sub
+            Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
+                Return New LineDetailDataRow(builder)
+            End Function
         End Class
 
         Public Class LineDetailDataRow

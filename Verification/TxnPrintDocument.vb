@@ -122,8 +122,12 @@ Namespace Verification
             ClientSize = New Size(480, 640)
             Dim tools As New ToolStrip
             tools.Items.Add("&Print", Nothing, AddressOf PrintClick)
-            tools.Items.Add("&Close", Nothing, Sub(s, e) Close())
-            Dim panel As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False}
+            tools.Items.Add("&Close", Nothing, AddressOf Close_Click)
+            Dim panel As New FlowLayoutPanel
+            panel.Dock = DockStyle.Fill
+            panel.AutoScroll = True
+            panel.FlowDirection = FlowDirection.TopDown
+            panel.WrapContents = False
             For i As Integer = 0 To doc.Pages.Count - 1
                 Dim bmp As New Bitmap(850, 1100)
                 Using g As Graphics = Graphics.FromImage(bmp)
@@ -131,10 +135,19 @@ Namespace Verification
                     doc.DrawPage(g, New Rectangle(60, 60, 730, 980), i)
                 End Using
                 PageImages.Add(bmp)
-                panel.Controls.Add(New PictureBox With {.Image = bmp, .SizeMode = PictureBoxSizeMode.Zoom, .Size = New Size(425, 550), .BorderStyle = BorderStyle.FixedSingle})
+                Dim page As New PictureBox
+                page.Image = bmp
+                page.SizeMode = PictureBoxSizeMode.Zoom
+                page.Size = New Size(425, 550)
+                page.BorderStyle = BorderStyle.FixedSingle
+                panel.Controls.Add(page)
             Next
             Controls.Add(panel)
             Controls.Add(tools)
+        End Sub
+
+        Private Sub Close_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            Close()
         End Sub
 
         Private Sub PrintClick(ByVal sender As Object, ByVal e As EventArgs)
