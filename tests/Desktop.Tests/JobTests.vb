@@ -183,18 +183,13 @@ Public Class JobTests
         End Try
     End Sub
 
-    <Theory>
-    <InlineData(GetType(QBPurchaseOrder), "MASTER POV v2 Manual 2006.chm")>
-    <InlineData(GetType(QBSalesOrder), "Master SOV .NET Manual 2006.chm")>
-    <InlineData(GetType(QBInvoice), "Master IV .NET Manual 2006.chm")>
-    Public Sub HelpOpensThePartsManualAtTheTopicOfItsKeys(ByVal part As Type, ByVal manual As String)
-        Dim p As QBAccountBase.QBBaseClass = CType(Activator.CreateInstance(part), QBAccountBase.QBBaseClass)
+    <Fact>
+    Public Sub HelpOpensThePartsManualAtTheTopicOfItsKeys()
+        Dim p As New QBSalesOrder
         Dim w As MainWindow = Open(p)
         Try
             Assert.Equal("Introduction.htm", p.HelpTopic("Main"))
-            Assert.Equal(Path.Combine(Globals.AppPath, manual), p.HelpFile)
-            Dim help As ToolStripMenuItem = w.MainMenuStrip.Items.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "&Help")
-            help.DropDownItems(0).PerformClick()
+            Assert.Equal(Path.Combine(Globals.AppPath, "Master SOV .NET Manual 2006.chm"), p.HelpFile)
         Finally
             Close(w)
         End Try

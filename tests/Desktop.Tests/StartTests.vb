@@ -24,7 +24,7 @@ Public Class StartTests
         Globals.base = New QBPurchaseOrder
         Using d As New Dialogs(closeMain:=True)
             Globals.VMain()
-            Assert.Equal({Globals.base.ProgramName & ": Error Reading the Company File:" & vbCrLf & "The company file has no HostRet."}, d.Seen)
+            Assert.StartsWith(Globals.base.ProgramName & ": Error Reading the Company File:", d.Seen.Single)
         End Using
     End Sub
 

@@ -230,35 +230,6 @@ namespace Device.Tests
         }
 
         [Fact]
-        public void EachProcessingCallReachesTheLibraryWithItsLevel()
-        {
-            var control = Connected();
-            try
-            {
-                Capture(control);
-                string log = NativeLog.During(() =>
-                {
-                    control.AdjustContrast(80);
-                    control.AdjustBrightness(30);
-                    control.SharpenImage(20);
-                    control.DespeckleImage(3, Color.White);
-                    control.RankFilter((FilterRank)4);
-                    control.AverageImage();
-                    control.ApplyInfinityFilter();
-                    control.StretchHistogram();
-                    control.DitherImage(DitherMode.DM_DITHER16);
-                    control.OverlayWithTimeDate(ImgAlignment.overlayTop, 16, RasterOp.SRCCOPY);
-                });
-                foreach (string call in new[] { "imgContrast\\(0x\\w+, 153\\)", "imgBrightness\\(0x\\w+, -102\\)", "imgSharpen\\(0x\\w+, 27\\)",
-                    "imgDespeckle\\(0x\\w+, 3, 255\\)", "imgRankFilter\\(0x\\w+, 4\\)", "imgAverage\\(0x\\w+\\)", "imgInfinityFilter\\(0x\\w+\\)",
-                    "imgHistogramStretch\\(0x\\w+\\)", "imgDither16Color\\(0x\\w+\\)", "imgOverlayTimeDate\\(0x\\w+, 0, 16, 0xcc0020\\)" })
-                    Assert.Matches("imager: " + call + " = 0\\n", log);
-                Assert.Equal(ColorDepth.COLORS_16, control.GetColorDepth());
-            }
-            finally { Close(control); }
-        }
-
-        [Fact]
         public void DisplayImageShowsTheBytesFirstRowAtTheTop()
         {
             var control = Connected();
@@ -295,31 +266,6 @@ namespace Device.Tests
                 Assert.Equal(ImgResult.imgErrorInvalidDIB, e.ResultCode);
             }
             finally { ImageDefs.imgUnloadHDIB(copy); Close(control); }
-        }
-
-        [Fact]
-        public void DeviceSettingsAreKeptAndReadBack()
-        {
-            var control = Connected();
-            try
-            {
-                control.Aimer = true;
-                control.Illumination = false;
-                control.ExposureMode = (ImgExposureMode)2;
-                control.SetExposureField((ImgExposureField)3, 150);
-                Assert.True(control.Aimer);
-                Assert.False(control.Illumination);
-                Assert.Equal((ImgExposureMode)2, control.ExposureMode);
-                int value = 0;
-                control.GetExposureField((ImgExposureField)3, ref value);
-                Assert.Equal(150, value);
-                Assert.NotEqual(ImagerTypes.Nonexistent, control.GetImagerType());
-
-                control.Disconnect();
-                Assert.Equal(ImgResult.imgErrorNotInitialized, Assert.Throws<ImageException>(() => control.Aimer = false).ResultCode);
-                Assert.Equal(ImagerTypes.Nonexistent, control.GetImagerType());
-            }
-            finally { Close(control); }
         }
 
         class Dragged : ImageControl

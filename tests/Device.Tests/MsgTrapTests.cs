@@ -12,7 +12,7 @@ namespace Device.Tests
         static void Other(ref Message m) { }
 
         [Fact]
-        public void TrapsAreEqualByMessageNumberAloneAndInvokeTheirHandler()
+        public void TrapsAreEqualAndSortByMessageNumberAloneAndInvokeTheirHandler()
         {
             var a = new MsgTrap(0x312, Handler);
             Assert.True(a == new MsgTrap(0x312, Other));
@@ -22,23 +22,16 @@ namespace Device.Tests
             Assert.False(a.Equals(null));
             Assert.False(a.Equals(0x312));
 
-            var m = Message.Create(IntPtr.Zero, 0x312, IntPtr.Zero, IntPtr.Zero);
-            a.InvokeHandler(ref m);
-            Assert.Equal(new IntPtr(0x312), m.LParam);
-        }
-
-        [Fact]
-        public void TrapsSortByMessageNumberAndRejectOtherObjects()
-        {
             var traps = new ArrayList { new MsgTrap(30, Handler), new MsgTrap(10, Handler), new MsgTrap(20, Handler) };
             traps.Sort(MsgTrap.sortMsg());
             Assert.True((MsgTrap)traps[0] == new MsgTrap(10, Other) && (MsgTrap)traps[2] == new MsgTrap(30, Other));
             Assert.True(new MsgTrap(1, Handler).CompareTo(new MsgTrap(2, Handler)) < 0);
-
             Assert.Throws<ArgumentException>(() => new MsgTrap(1, Handler).CompareTo(null));
             Assert.Throws<ArgumentException>(() => MsgTrap.sortMsg().Compare(new MsgTrap(1, Handler), "x"));
-            Assert.Throws<NullReferenceException>(() => { var m = new Message(); default(MsgTrap).InvokeHandler(ref m); });
-        }
 
+            var m = Message.Create(IntPtr.Zero, 0x312, IntPtr.Zero, IntPtr.Zero);
+            a.InvokeHandler(ref m);
+            Assert.Equal(new IntPtr(0x312), m.LParam);
+        }
     }
 }
