@@ -257,8 +257,9 @@ Namespace Verification
             For Each t As QBData.TransactionRow In SelectedTxns()
                 ids.Add(t.TxnID)
             Next
+            ' The negative rows that a post leaves for over-counts record what was taken out; they hold no count to post.
             For Each u As QBData.UpdateRow In QBD.Update.Select()
-                u.Selected = ids.Contains(u.TxnID)
+                u.Selected = ids.Contains(u.TxnID) AndAlso u.Qty > 0
             Next
             m_base.PostNewTxns(QBD)
             SaveKept()

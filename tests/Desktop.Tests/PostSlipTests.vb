@@ -156,4 +156,37 @@ Public Class PostSlipTests
             Close(w)
         End Try
     End Sub
+
+    ''' <summary>Posting a counted order again writes nothing more: the over-count's negative row holds no count to post.</summary>
+    <Fact>
+    Public Sub PostingTheSameCountsAgainWritesNoEmptyTransaction()
+        Dim part As New QBPurchaseOrder
+        Dim w As MainWindow = Open(part)
+        Try
+            w.LoadByRefN("7", "")
+            Using HandheldTests.Handheld(part, New Dictionary(Of String, String) From {{"T7.txt", HandheldTests.Counted("PO-1", "7", "Acme Supply", "Over", HandheldTests.DT("Widget", 6, 8))}})
+                w.ReceiveFromHandheld()
+            End Using
+            HandheldTests.Post(w)
+            Assert.Empty(HandheldTests.Post(w))
+            Assert.Single(HandheldTests.Company().<ItemReceiptRet>)
+        Finally
+            Close(w)
+        End Try
+        Dim so As New QBSalesOrder
+        w = Open(so)
+        Try
+            Using Setting(so, "Update", "TxnAccount", "Accounts Receivable")
+                w.LoadByRefN("1001", "")
+                Using HandheldTests.Handheld(so, New Dictionary(Of String, String) From {{"T1001.txt", HandheldTests.Counted("SO-1", "1001", "Bob's Shop", "Over", HandheldTests.DT("Widget", 4, 6))}})
+                    w.ReceiveFromHandheld()
+                End Using
+                HandheldTests.Post(w)
+                Assert.Empty(HandheldTests.Post(w))
+            End Using
+            Assert.Equal(2, HandheldTests.Company().<InvoiceRet>.Count)
+        Finally
+            Close(w)
+        End Try
+    End Sub
 End Class
