@@ -31,6 +31,7 @@ Namespace Verification
 
             Dim menu As New MenuStrip
             Dim file As New ToolStripMenuItem("&File")
+            file.DropDownItems.Add("&Options...", Nothing, AddressOf Options_Click)
             file.DropDownItems.Add("E&xit", Nothing, AddressOf Exit_Click)
             Dim txn As New ToolStripMenuItem("&" & base.TxnLong)
             txn.DropDownItems.Add("&Show in QuickBooks", Nothing, AddressOf ShowSelected)
@@ -96,7 +97,7 @@ Namespace Verification
             LoadKept()
         End Sub
 
-        Private Shared Function Caption(ByVal text As String) As Label
+        Friend Shared Function Caption(ByVal text As String) As Label
             Dim l As New Label
             l.Text = text
             l.AutoSize = True
@@ -124,6 +125,12 @@ Namespace Verification
 
         Private Sub Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
             Close()
+        End Sub
+
+        Private Sub Options_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            Using d As New OptionsDialog(m_base)
+                d.ShowDialog(Me)
+            End Using
         End Sub
 
         Private Sub Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -221,6 +228,56 @@ Namespace Verification
         Private Sub ShowSelected(ByVal sender As System.Object, ByVal e As System.EventArgs)
             Dim sel As List(Of QBData.TransactionRow) = SelectedTxns()
             If sel.Count > 0 Then m_base.ShowInQuickBooks(sel(0).TxnID, QBD)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The settings that the parts read: a group listed and posted as one line (ItemFilters/Group), the
+    ''' item custom fields whose values fill Location and Barcode (CustomFields), and a to-do when a post
+    ''' fails (Update/TaxErrorToDo). OK saves them.
+    ''' </summary>
+    Public Class OptionsDialog
+        Inherits Form
+
+        Private ReadOnly m_base As QBBaseClass
+        Public ReadOnly Group As New CheckBox
+        Public ReadOnly Location As New TextBox
+        Public ReadOnly Barcode As New TextBox
+        Public ReadOnly TaxErrorToDo As New CheckBox
+        Public ReadOnly OK As New Button
+
+        Public Sub New(ByVal base As QBBaseClass)
+            m_base = base
+            Text = base.ProgramName & " Options"
+            FormBorderStyle = FormBorderStyle.FixedDialog
+            StartPosition = FormStartPosition.CenterParent
+            AutoSize = True
+            AutoSizeMode = AutoSizeMode.GrowAndShrink
+            Group.Text = "List and post a group as one line"
+            Group.AutoSize = True
+            Group.Checked = CBool(base.GetProgKeyStr("Group", False, "ItemFilters"))
+            Location.Text = base.GetProgKeyStr("Location", "", "CustomFields")
+            Barcode.Text = base.GetProgKeyStr("Barcode", "", "CustomFields")
+            TaxErrorToDo.Text = "Write a To Do when a post fails"
+            TaxErrorToDo.AutoSize = True
+            TaxErrorToDo.Checked = CBool(base.GetProgKeyStr("TaxErrorToDo", True, "Update"))
+            OK.Text = "OK"
+            OK.DialogResult = DialogResult.OK
+            AddHandler OK.Click, AddressOf OK_Click
+            Dim panel As New FlowLayoutPanel
+            panel.FlowDirection = FlowDirection.TopDown
+            panel.AutoSize = True
+            panel.Controls.AddRange(New Control() {Group, MainWindow.Caption("Location custom field"), Location,
+                                                   MainWindow.Caption("Barcode custom field"), Barcode, TaxErrorToDo, OK})
+            Controls.Add(panel)
+            AcceptButton = OK
+        End Sub
+
+        Private Sub OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+            m_base.SaveProgKeyStr("Group", CStr(Group.Checked), "ItemFilters")
+            m_base.SaveProgKeyStr("Location", Location.Text.Trim, "CustomFields")
+            m_base.SaveProgKeyStr("Barcode", Barcode.Text.Trim, "CustomFields")
+            m_base.SaveProgKeyStr("TaxErrorToDo", CStr(TaxErrorToDo.Checked), "Update")
         End Sub
     End Class
 

@@ -119,7 +119,7 @@ Namespace Verification
         Public Sub New(ByVal doc As TxnPrintDocument)
             Document = doc
             Text = "Print Preview - " & doc.DocumentName
-            ClientSize = New Size(480, 640)
+            ClientSize = New Size(900, 700)
             Dim tools As New ToolStrip
             tools.Items.Add("&Print", Nothing, AddressOf PrintClick)
             tools.Items.Add("&Close", Nothing, AddressOf Close_Click)
@@ -137,8 +137,7 @@ Namespace Verification
                 PageImages.Add(bmp)
                 Dim page As New PictureBox
                 page.Image = bmp
-                page.SizeMode = PictureBoxSizeMode.Zoom
-                page.Size = New Size(425, 550)
+                page.SizeMode = PictureBoxSizeMode.AutoSize
                 page.BorderStyle = BorderStyle.FixedSingle
                 panel.Controls.Add(page)
             Next

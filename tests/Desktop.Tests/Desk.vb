@@ -136,6 +136,8 @@ Public Class Dialogs
     Implements IDisposable
 
     Public ReadOnly Seen As New List(Of String)
+    ''' <summary>Fills in and closes the options dialog.</summary>
+    Public Options As Action(Of OptionsDialog)
     Private WithEvents m_timer As New Timer With {.Interval = 50}
     Private ReadOnly m_closeMain As Boolean
     Private ReadOnly m_handled As New HashSet(Of Form)
@@ -159,6 +161,9 @@ Public Class Dialogs
                 Dim a As AccountDialog = CType(f, AccountDialog)
                 Seen.Add("accounts: " & String.Join(", ", a.Accounts.Items.Cast(Of Object).Select(Function(o) o.ToString)))
                 a.DialogResult = DialogResult.OK
+                Continue For
+            ElseIf TypeOf f Is OptionsDialog AndAlso Options IsNot Nothing Then
+                Options(CType(f, OptionsDialog))
                 Continue For
             ElseIf m_closeMain AndAlso TypeOf f Is MainWindow Then
                 Seen.Add("main window: " & f.Text)

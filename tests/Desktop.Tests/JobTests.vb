@@ -194,4 +194,34 @@ Public Class JobTests
             Close(w)
         End Try
     End Sub
+
+    Private Shared Sub SetOptions(ByVal o As OptionsDialog)
+        o.Group.Checked = True
+        o.Location.Text = "Bin"
+        o.Barcode.Text = "UPC"
+        o.OK.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub TheOptionsSetGroupsAndTheCustomFieldsOfTheNextLoad()
+        Dim part As New QBPurchaseOrder
+        Dim co As XElement = SampleCompany()
+        co.<ItemInventoryRet>.First.Add(<DataExtRet><DataExtName>UPC</DataExtName><DataExtValue>0042</DataExtValue></DataExtRet>)
+        Dim w As MainWindow = Open(part, co)
+        Try
+            Using g As IDisposable = Setting(part, "ItemFilters", "Group", "False"), l As IDisposable = Setting(part, "CustomFields", "Location", ""),
+                  b As IDisposable = Setting(part, "CustomFields", "Barcode", ""), t As IDisposable = Setting(part, "Update", "TaxErrorToDo", "True")
+                Using d As New Dialogs
+                    d.Options = AddressOf SetOptions
+                    ClickMenu(CType(w.MainMenuStrip.Items(0), ToolStripMenuItem), "&Options...")
+                End Using
+                w.LoadByRefN("", "")
+                Assert.Single(w.QBD.TxnLine.Select("TxnID = 'PO-3' AND Name = 'Kit'"))
+                Assert.Empty(w.QBD.TxnLine.Select("TxnID = 'PO-3' AND Name = 'Bolt'"))
+                Assert.Contains("Widget" & vbTab & "0042" & vbTab & "Blue widget" & vbTab & "A-1" & vbTab, w.HandheldFile(Txn(w, "PO-1")))
+            End Using
+        Finally
+            Close(w)
+        End Try
+    End Sub
 End Class
