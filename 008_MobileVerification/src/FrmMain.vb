@@ -252,6 +252,8 @@ Public Class FrmMain
         ' clears CurrentSite.
         SiteVisable = Base.Data.Sites.Rows.Count > 0
         BS.ResumeBinding()
+        ' Under Mono the refilled box shows the first row without selecting it.
+        CmbTxn.SelectedIndex = BS.Position
 
         If Not String.IsNullOrEmpty(Me.m_lasttxn) Then
             Dim i As Integer

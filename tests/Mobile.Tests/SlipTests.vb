@@ -122,4 +122,17 @@ Public Class SlipTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ScanOpensTheTransactionShownAfterGet()
+        Run(Sub()
+                Start()
+                WriteTxn("Imports", "2002", 0, DT("B200", "222", 1, 0))
+                GetTxn(0, DT("A100", "111", 2, 0))
+                Assert.Equal("Customer 2001", CType(Member(Top, "LblCustomer"), Control).Text)
+                Click("BtScan")
+                Assert.IsType(Of FrmScan)(Top)
+                Assert.Equal("2001", ScanData.CurRow.REFN)
+            End Sub)
+    End Sub
+
 End Class
