@@ -304,19 +304,19 @@ Public Class MForm
     End Property
 
     ''' <summary>
-    ''' Example: Height 320, Pan.Top 20 and keyboard closed give 320 - 40 = 280. With an 80-high
+    ''' Example: client height 320, Pan.Top 20 and keyboard closed give 320 - 40 = 280. With an 80-high
     ''' panel open, the result is 320 - 80 - 60 = 180.
     ''' </summary>
     Protected ReadOnly Property NewFormHeight() As Integer
         Get
             If Me.m_ip Then
                 Try
-                    Return Me.Height - Me.IP.Bounds.Height - (Me.Pan.Top * 3)
+                    Return Me.ClientSize.Height - Me.IP.Bounds.Height - (Me.Pan.Top * 3)
                 Catch ex As Exception
-                    Return Me.Height - (Me.Pan.Top * 2)
+                    Return Me.ClientSize.Height - (Me.Pan.Top * 2)
                 End Try
             Else
-                Return Me.Height - (Me.Pan.Top * 2)
+                Return Me.ClientSize.Height - (Me.Pan.Top * 2)
             End If
         End Get
     End Property

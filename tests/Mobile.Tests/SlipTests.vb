@@ -135,4 +135,37 @@ Public Class SlipTests
             End Sub)
     End Sub
 
+    ''' <summary>Asserts that each named control of the screen shown now lies inside its window.</summary>
+    Private Shared Sub AssertInside(ByVal ParamArray names() As String)
+        For Each name As String In names
+            Dim c As Control = CType(Member(Top, name), Control)
+            Assert.True(Top.RectangleToScreen(Top.ClientRectangle).Contains(c.RectangleToScreen(c.ClientRectangle)), name)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TheBottomButtonsOfEachScreenAreInsideItsWindow()
+        Run(Sub()
+                Start()
+                GetTxn(1, SerialDT("A100", "111", 2))
+                Click("BtScan")
+                AssertInside("BtCancel", "BtDone")
+                Click("BtAdd")
+                Click("MuDetail")
+                AssertInside("TxtValue")
+                Click("MuDone")
+                Click("BtDone")
+                Click("MuView")
+                AssertInside("BtBack")
+                Click("BtBack")
+                Click("MuSettings")
+                AssertInside("BtSave", "BtClose")
+                CType(Member(Top, "ChScanKeys"), CheckBox).Checked = True
+                Click("BtSave")
+                Click("BtClose")
+                Click("BtScan")
+                AssertInside("BtCancel", "BtDone")
+            End Sub)
+    End Sub
+
 End Class
