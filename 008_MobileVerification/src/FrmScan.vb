@@ -7,7 +7,7 @@ Public Class FrmScan
 
         ' Add any initialization after the InitializeComponent() call.
         BS.DataSource = Base.Data.DETAILTOTAL
-        DGDetail.DataSource = BS
+        DGDetail.DataSource = BS.List
     End Sub
 
 #Region " Resource Strings "
@@ -594,6 +594,7 @@ Public Class FrmScan
             End Select
             ' This must come after m_Disp is set, because DispString reads it.
             DGCItem.MappingName = DispString
+            DGCItem.PropertyDescriptor = BS.GetItemProperties(Nothing)(DispString)
         End Set
     End Property
 

@@ -7,7 +7,7 @@ Public Class FrmScanKeys
 
         ' Add this line after InitializeComponent()
         BS.DataSource = Data.DETAILTOTAL
-        DGDetail.DataSource = BS
+        DGDetail.DataSource = BS.List
 
 
     End Sub
@@ -441,6 +441,7 @@ Public Class FrmScanKeys
             ' DispString values must be DETAILTOTAL column names, because the item column and the
             ' sort both bind to them.
             DGCItem.MappingName = DispString
+            DGCItem.PropertyDescriptor = BS.GetItemProperties(Nothing)(DispString)
         End Set
     End Property
     Private ReadOnly Property DispString() As String

@@ -168,4 +168,25 @@ Public Class SlipTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub TheScanAndKeypadGridsShowTheirStyledColumns()
+        Run(Sub()
+                Start()
+                GetTxn(0, DT("A100", "111", 2, 0))
+                For Each keys As Boolean In New Boolean() {False, True}
+                    Click("MuSettings")
+                    CType(Member(Top, "ChScanKeys"), CheckBox).Checked = keys
+                    Click("BtSave")
+                    Click("BtClose")
+                    Click("BtScan")
+                    Dim g As DataGrid = CType(Member(Top, "DGDetail"), DataGrid)
+                    Assert.Equal({"A100", "2"}, {g(0, 0).ToString(), g(0, 1).ToString()})
+                    Click("MuDesc")
+                    Assert.Equal("A100 item", g(0, 0))
+                    Click("MuProd")
+                    Click("BtDone")
+                Next
+            End Sub)
+    End Sub
+
 End Class
