@@ -37,11 +37,11 @@ Namespace Global.ScannerBase
 
     ''' <summary>
     ''' The handheld's scanner: one decoding control. Enabled(form) arms it for that form, where
-    ''' the trigger key (Pause, a key the forms do not otherwise use) reads a barcode; each barcode
-    ''' decoded raises Scan with its text.
+    ''' the trigger key (Pause, a key the forms do not otherwise use) reads a barcode whatever
+    ''' control of the form has the keyboard; each barcode decoded raises Scan with its text.
     ''' </summary>
     Public Class DeviceScanner
-        Implements IScanner
+        Implements IScanner, IMessageFilter
 
         Public Const TriggerKey As Keys = Keys.Pause
 
@@ -65,6 +65,7 @@ Namespace Global.ScannerBase
                 m_decoder = New Decoder
                 m_decoder.AutoLEDs = True
                 AddHandler m_decoder.DecodeEvent, AddressOf Decoded
+                Application.AddMessageFilter(Me)
             Catch ex As LANLETIX.DataCollection.Decoding.DecodeException
                 m_decoder = Nothing
             End Try
@@ -81,10 +82,8 @@ Namespace Global.ScannerBase
                 If value = m_armed.Contains(form) Then Return
                 If value Then
                     m_armed.Add(form)
-                    AddHandler form.KeyDown, AddressOf TriggerDown
                 Else
                     m_armed.Remove(form)
-                    RemoveHandler form.KeyDown, AddressOf TriggerDown
                 End If
                 m_decoder.AutoScan = m_armed.Count > 0
             End Set
@@ -96,12 +95,16 @@ Namespace Global.ScannerBase
             End Get
         End Property
 
-        Private Sub TriggerDown(ByVal sender As Object, ByVal e As KeyEventArgs)
-            If e.KeyCode = TriggerKey Then
-                e.Handled = True
+        ''' <summary>The trigger key down, heard before the control that has the keyboard, or with none.</summary>
+        Private Function TriggerDown(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+            Const WM_KEYDOWN As Integer = &H100
+            Dim c As Control = Control.FromChildHandle(m.HWnd)
+            If m.Msg = WM_KEYDOWN AndAlso m.WParam.ToInt32() = TriggerKey AndAlso m_armed.Count > 0 AndAlso (c Is Nothing OrElse m_armed.Contains(c.FindForm())) Then
                 m_decoder.ScanBarcode()
+                Return True
             End If
-        End Sub
+            Return False
+        End Function
 
         Private Sub Decoded(ByVal sender As Object, ByVal e As LANLETIX.DataCollection.Decoding.DecodeEventArgs)
             If e.DecodeMsg.rResult = LANLETIX.DataCollection.Decoding.Result.RESULT_SUCCESS Then

@@ -88,6 +88,8 @@ Public NotInheritable Class MobileApp
         Base.CurrentBin = String.Empty
         Base.StateInProgress = False
         Base.StateReader = Nothing
+        ' The last start's scanner hears the trigger no more.
+        If Base.Scanner IsNot Nothing Then Application.RemoveMessageFilter(CType(Base.Scanner, IMessageFilter))
     End Sub
 
     ''' <summary>Queues the buttons ("Yes", "No", "Cancel", "OK") that answer the next message boxes.</summary>

@@ -17,9 +17,21 @@ Public Class ScanJobTests
         System.IO.File.Delete(file)
     End Sub
 
-    ''' <summary>Presses the trigger key on the screen shown now.</summary>
+    ''' <summary>
+    ''' Presses the trigger key as Mono's X11 driver does: its key-down is queued for the control
+    ''' that has the keyboard; when none has it, only the message loop's filters see it.
+    ''' </summary>
     Private Shared Sub Trigger()
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Top, New Object() {New KeyEventArgs(ScannerBase.DeviceScanner.TriggerKey)})
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static
+        Dim xplat As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")
+        Dim msg As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.Msg")
+        Dim focus As Object = xplat.GetMethod("GetFocus", flags).Invoke(Nothing, Nothing)
+        Dim key As New IntPtr(ScannerBase.DeviceScanner.TriggerKey)
+        If IntPtr.Zero.Equals(focus) Then
+            Application.FilterMessage(Message.Create(IntPtr.Zero, &H100, key, IntPtr.Zero))
+        Else
+            xplat.GetMethod("PostMessage", flags, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing).Invoke(Nothing, {focus, [Enum].ToObject(msg, &H100), key, IntPtr.Zero})
+        End If
         Application.DoEvents()
     End Sub
 
@@ -63,9 +75,10 @@ Public Class ScanJobTests
                 Click("BtScan")
                 Assert.IsType(Of FrmScan)(Top)
 
-                Scan("Q2#", "111", "111", "222", "999")
+                Scan("Q2#", "111", "222", "999")
                 Assert.Equal("Item Not Found", Text("Scan2"))
-                ' A press that reads nothing reaches no screen.
+                ' The press after the box reads the next barcode; a press that reads nothing reaches no screen.
+                Scan("111")
                 Trigger()
                 Assert.Single(Boxes)
                 Assert.Contains("Item Not Found: 999 -> OK", Boxes(0))
