@@ -8,7 +8,7 @@ Public Class FileXmlDocument
   Public Delegate Sub FileAction(ByVal name As String, ByVal data As String)
 
   Public Sub New()
-    d = New Dictionary(Of String, String)
+    d = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
   End Sub
   Public Sub New(ByVal vVersion As Long)
     Me.New()
@@ -73,9 +73,8 @@ Public Class FileXmlDocument
 
   Public Sub AddFile(ByVal name As String, ByVal data As String)
     If String.IsNullOrEmpty(name) Then Throw New ArgumentException("name must have a value", "name")
-    ' Names are stored lowercased, so names differing only in case share one entry and the later
-    ' data replaces the earlier.
-    name = name.ToLower()
+    ' Names differing only in case share one entry, which keeps the first name's case, and the
+    ' later data replaces the earlier.
     If d.ContainsKey(name) Then
       d(name) = data
     Else

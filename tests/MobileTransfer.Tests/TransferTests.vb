@@ -142,24 +142,25 @@ Public Class TransferTests
     End Sub
 
     <Fact>
-    Public Sub S3GetUnpacksTheOfficeDataOnlyWhenItsVersionChanged()
+    Public Sub S3GetTakesInTheOfficeDataOnlyWhenItsVersionChanged()
         Using store As New S3Store
             Run(Sub()
-                    Dim office As String = "<FILES Version=""3""><FILE Name=""Notes.txt"">first</FILE></FILES>"
+                    Dim office As String = "<FILES Version=""3""><FILE Name=""SITES.txt"">S1" & vbTab & "Front</FILE><FILE Name=""T8103.txt"">" & HD("8103") & "</FILE></FILES>"
                     StartS3(Sub() store.Put(S3Store.User & "/officedata.xml", office))
-                    Dim notes As String = Path.Combine(AppFile("Imports"), "notes.txt")
+                    Dim txn As String = Path.Combine(AppFile("DATA"), "T8103.txt")
                     Click("BtGet")
                     Click("BtExit")
-                    Assert.Equal("first", File.ReadAllText(notes))
+                    Assert.Equal("8103", Text("CmbTxn"))
+                    Assert.True(CType(Member(Top, "PanSite"), Control).Visible)
                     Assert.Contains("Version=""3""", Base.GetSetting("S3ImportVer", ""))
-                    File.Delete(notes)
+                    File.Delete(txn)
                     Click("BtGet")
                     Click("BtExit")
-                    Assert.False(File.Exists(notes))
-                    store.Put(S3Store.User & "/officedata.xml", office.Replace("3", "4").Replace("first", "second"))
+                    Assert.False(File.Exists(txn))
+                    store.Put(S3Store.User & "/officedata.xml", office.Replace("Version=""3""", "Version=""4"""))
                     Click("BtGet")
                     Click("BtExit")
-                    Assert.Equal("second", File.ReadAllText(notes))
+                    Assert.True(File.Exists(txn))
                 End Sub)
         End Using
     End Sub
