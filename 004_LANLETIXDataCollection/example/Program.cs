@@ -1,19 +1,9 @@
 using System;
-using LANLETIX.DataCollection;
 using LANLETIX.DataCollection.Decoding;
 using LANLETIX.DataCollection.PDTDecoding;
 
 namespace DataCollectionExample
 {
-    /// <summary>A decoding control with its message window, as a program sets it up.</summary>
-    class Scanner : DecodeControl
-    {
-        public Scanner()
-        {
-            decodeWin = new LocalMsgWindow(this);
-        }
-    }
-
     static class Program
     {
         /// <summary>
@@ -27,7 +17,7 @@ namespace DataCollectionExample
             if (job == "image") return ImageJob.Run(args);
             if (job == "scan")
             {
-                using (var scanner = new Scanner())
+                using (var scanner = new DecodeControl())
                 {
                     bool read = true;
                     scanner.DecodeEvent += (sender, e) =>

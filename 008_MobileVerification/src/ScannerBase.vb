@@ -45,16 +45,7 @@ Namespace Global.ScannerBase
 
         Public Const TriggerKey As Keys = Keys.Pause
 
-        ''' <summary>The decoding control with the message window its creator is to give it.</summary>
-        Private Class Decoder
-            Inherits LANLETIX.DataCollection.PDTDecoding.DecodeControl
-
-            Public Sub New()
-                decodeWin = New LANLETIX.DataCollection.LocalMsgWindow(Me)
-            End Sub
-        End Class
-
-        Private ReadOnly m_decoder As Decoder
+        Private ReadOnly m_decoder As LANLETIX.DataCollection.PDTDecoding.DecodeControl
         Private ReadOnly m_armed As New List(Of Form)
 
         Public Event Scan As IScanner.ScanEventHandler Implements IScanner.Scan
@@ -62,7 +53,7 @@ Namespace Global.ScannerBase
         ''' <summary>Connects the decoder; when it does not connect there is no scanner.</summary>
         Public Sub New()
             Try
-                m_decoder = New Decoder
+                m_decoder = New LANLETIX.DataCollection.PDTDecoding.DecodeControl
                 m_decoder.AutoLEDs = True
                 AddHandler m_decoder.DecodeEvent, AddressOf Decoded
                 Application.AddMessageFilter(Me)

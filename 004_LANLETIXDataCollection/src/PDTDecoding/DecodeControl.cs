@@ -36,6 +36,11 @@ namespace LANLETIX.DataCollection.PDTDecoding {
         private int m_decodeTime;
         public event DecodeEventHandler DecodeEvent;
 
+        public DecodeControl() {
+            this.decodeWin = new LocalMsgWindow(this);
+            this.sendKeys = new SendKeys();
+        }
+
         protected override void Dispose(bool disposing) {
             try {
                 if (Environment.OSVersion.Platform == PlatformID.WinCE) {
