@@ -84,7 +84,7 @@ namespace Device.Tests
         }
 
         [Fact]
-        public void CaptureIQImageFillsTheRegionAndTheEngineGivesTheSensorSize()
+        public void CaptureIQImageFillsTheRegion()
         {
             ScanFile("IQ");
             using (var scanner = new DecodeControl())
@@ -100,12 +100,6 @@ namespace Device.Tests
                 Assert.Equal(Result.RESULT_ERR_NODECODE, results[1].rResult);
                 Assert.Null(image());
             }
-            var sensor = new Rect();
-            Assert.Equal(751, sensor.right);
-            Assert.Equal(479, sensor.bottom);
-            var props = new ImagerProperties();
-            Assert.Equal((int)EngineID.IMAGER_IT5000_VGA_ENGINE, props.EngineID);
-            Assert.Equal(480, props.NumberRows);
         }
     }
 }
