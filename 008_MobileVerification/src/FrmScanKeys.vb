@@ -381,7 +381,7 @@ Public Class FrmScanKeys
             Base.StateReader.Close()
             Base.StateReader = Nothing
         End If
-        IO.File.Delete(IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location) & "\state.sav")
+        System.IO.File.Delete(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\state.sav")
     End Sub
 
 
