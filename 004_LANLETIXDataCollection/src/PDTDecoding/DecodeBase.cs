@@ -18,6 +18,9 @@ namespace LANLETIX.DataCollection.PDTDecoding
         protected byte[] bIqData;
         protected Control savedFocus;
         private Result result;
+        private bool bAutoSounds = true;
+        private AudioDevice nAudioMode = AudioDevice.SND_STANDARD;
+        private int nScanTimeout = 5000;
 
         public DecodeBase()
         {
@@ -42,16 +45,28 @@ namespace LANLETIX.DataCollection.PDTDecoding
         }
 
         [DefaultValue(true)]
-        public bool AutoSounds { get; set; } = true;
+        public bool AutoSounds
+        {
+            get { return this.bAutoSounds; }
+            set { this.bAutoSounds = value; }
+        }
 
         public bool ContinuousScan { get; set; }
 
         [DefaultValue(AudioDevice.SND_STANDARD)]
-        public AudioDevice AudioMode { get; set; } = AudioDevice.SND_STANDARD;
+        public AudioDevice AudioMode
+        {
+            get { return this.nAudioMode; }
+            set { this.nAudioMode = value; }
+        }
 
         /// <summary>Milliseconds a scan waits for a barcode.</summary>
         [DefaultValue(5000)]
-        public int ScanTimeout { get; set; } = 5000;
+        public int ScanTimeout
+        {
+            get { return this.nScanTimeout; }
+            set { this.nScanTimeout = value; }
+        }
 
         /// <summary>The window that decoded text is typed into (VirtualKeyMode); 0 for the focused one.</summary>
         public int VirtualKeyDest { get; set; }
