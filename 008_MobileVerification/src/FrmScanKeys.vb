@@ -7,7 +7,7 @@ Public Class FrmScanKeys
 
         ' Add this line after InitializeComponent()
         BS.DataSource = Data.DETAILTOTAL
-        DGDetail.DataSource = BS
+        DGDetail.DataSource = BS.List
 
 
     End Sub
@@ -381,7 +381,7 @@ Public Class FrmScanKeys
             Base.StateReader.Close()
             Base.StateReader = Nothing
         End If
-        IO.File.Delete(IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location) & "\state.sav")
+        System.IO.File.Delete(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\state.sav")
     End Sub
 
 
@@ -441,6 +441,7 @@ Public Class FrmScanKeys
             ' DispString values must be DETAILTOTAL column names, because the item column and the
             ' sort both bind to them.
             DGCItem.MappingName = DispString
+            DGCItem.PropertyDescriptor = BS.GetItemProperties(Nothing)(DispString)
         End Set
     End Property
     Private ReadOnly Property DispString() As String

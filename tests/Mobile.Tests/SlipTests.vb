@@ -122,4 +122,71 @@ Public Class SlipTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ScanOpensTheTransactionShownAfterGet()
+        Run(Sub()
+                Start()
+                WriteTxn("Imports", "2002", 0, DT("B200", "222", 1, 0))
+                GetTxn(0, DT("A100", "111", 2, 0))
+                Assert.Equal("Customer 2001", CType(Member(Top, "LblCustomer"), Control).Text)
+                Click("BtScan")
+                Assert.IsType(Of FrmScan)(Top)
+                Assert.Equal("2001", ScanData.CurRow.REFN)
+            End Sub)
+    End Sub
+
+    ''' <summary>Asserts that each named control of the screen shown now lies inside its window.</summary>
+    Private Shared Sub AssertInside(ByVal ParamArray names() As String)
+        For Each name As String In names
+            Dim c As Control = CType(Member(Top, name), Control)
+            Assert.True(Top.RectangleToScreen(Top.ClientRectangle).Contains(c.RectangleToScreen(c.ClientRectangle)), name)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TheBottomButtonsOfEachScreenAreInsideItsWindow()
+        Run(Sub()
+                Start()
+                GetTxn(1, SerialDT("A100", "111", 2))
+                Click("BtScan")
+                AssertInside("BtCancel", "BtDone")
+                Click("BtAdd")
+                Click("MuDetail")
+                AssertInside("TxtValue")
+                Click("MuDone")
+                Click("BtDone")
+                Click("MuView")
+                AssertInside("BtBack")
+                Click("BtBack")
+                Click("MuSettings")
+                AssertInside("BtSave", "BtClose")
+                CType(Member(Top, "ChScanKeys"), CheckBox).Checked = True
+                Click("BtSave")
+                Click("BtClose")
+                Click("BtScan")
+                AssertInside("BtCancel", "BtDone")
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheScanAndKeypadGridsShowTheirStyledColumns()
+        Run(Sub()
+                Start()
+                GetTxn(0, DT("A100", "111", 2, 0))
+                For Each keys As Boolean In New Boolean() {False, True}
+                    Click("MuSettings")
+                    CType(Member(Top, "ChScanKeys"), CheckBox).Checked = keys
+                    Click("BtSave")
+                    Click("BtClose")
+                    Click("BtScan")
+                    Dim g As DataGrid = CType(Member(Top, "DGDetail"), DataGrid)
+                    Assert.Equal({"A100", "2"}, {g(0, 0).ToString(), g(0, 1).ToString()})
+                    Click("MuDesc")
+                    Assert.Equal("A100 item", g(0, 0))
+                    Click("MuProd")
+                    Click("BtDone")
+                Next
+            End Sub)
+    End Sub
+
 End Class
