@@ -30,9 +30,12 @@ Public Class PostSlipTests
         End Try
     End Sub
 
-    ''' <summary>An order whose lines were all deleted after it was sent takes the counts as lines of their own (it threw).</summary>
+    ''' <summary>
+    ''' An order whose lines were all deleted after it was sent takes the counts as lines of their own (it threw),
+    ''' once: a second Post finds only the negative rows of the over-counts, which hold no count to post (it wrote an empty one).
+    ''' </summary>
     <Fact>
-    Public Sub AnOrderWithoutLinesTakesTheCountsAsOverCounts()
+    Public Sub AnOrderWithoutLinesTakesTheCountsAsOverCountsOnce()
         Dim part As New QBPurchaseOrder
         Dim w As MainWindow = Open(part)
         Try
@@ -42,6 +45,7 @@ Public Class PostSlipTests
             End Using
             EditCompany(Sub(co) co.<PurchaseOrderRet>.First.<PurchaseOrderLineRet>.Remove())
             Assert.Contains("Item: Widget 2", HandheldTests.Post(w).Single)
+            Assert.Empty(HandheldTests.Post(w))
             Assert.Equal({"Widget 2"}, Items(HandheldTests.Company().<ItemReceiptRet>.Single, "ItemLineRet"))
         Finally
             Close(w)
@@ -56,6 +60,7 @@ Public Class PostSlipTests
                 End Using
                 EditCompany(Sub(co) co.<SalesOrderRet>.First.Elements.Where(Function(x) x.Name.LocalName.StartsWith("SalesOrderLine")).Remove())
                 Assert.Contains("Item: Widget 1", HandheldTests.Post(w).Single)
+                Assert.Empty(HandheldTests.Post(w))
             End Using
             Assert.Equal({"Widget 1"}, Items(HandheldTests.Company().<InvoiceRet>.Single(Function(i) i.<TxnID>.Value <> "IN-1"), "InvoiceLineRet"))
         Finally
@@ -152,39 +157,6 @@ Public Class PostSlipTests
                 Assert.Empty(HandheldTests.Post(w))
             End Using
             Assert.Equal({"Bolt 48", "Bolt 24"}, Items(HandheldTests.Company().<InvoiceRet>.Single(Function(i) i.<TxnID>.Value <> "IN-1"), "InvoiceLineRet"))
-        Finally
-            Close(w)
-        End Try
-    End Sub
-
-    ''' <summary>Posting a counted order again writes nothing more: the over-count's negative row holds no count to post.</summary>
-    <Fact>
-    Public Sub PostingTheSameCountsAgainWritesNoEmptyTransaction()
-        Dim part As New QBPurchaseOrder
-        Dim w As MainWindow = Open(part)
-        Try
-            w.LoadByRefN("7", "")
-            Using HandheldTests.Handheld(part, New Dictionary(Of String, String) From {{"T7.txt", HandheldTests.Counted("PO-1", "7", "Acme Supply", "Over", HandheldTests.DT("Widget", 6, 8))}})
-                w.ReceiveFromHandheld()
-            End Using
-            HandheldTests.Post(w)
-            Assert.Empty(HandheldTests.Post(w))
-            Assert.Single(HandheldTests.Company().<ItemReceiptRet>)
-        Finally
-            Close(w)
-        End Try
-        Dim so As New QBSalesOrder
-        w = Open(so)
-        Try
-            Using Setting(so, "Update", "TxnAccount", "Accounts Receivable")
-                w.LoadByRefN("1001", "")
-                Using HandheldTests.Handheld(so, New Dictionary(Of String, String) From {{"T1001.txt", HandheldTests.Counted("SO-1", "1001", "Bob's Shop", "Over", HandheldTests.DT("Widget", 4, 6))}})
-                    w.ReceiveFromHandheld()
-                End Using
-                HandheldTests.Post(w)
-                Assert.Empty(HandheldTests.Post(w))
-            End Using
-            Assert.Equal(2, HandheldTests.Company().<InvoiceRet>.Count)
         Finally
             Close(w)
         End Try
