@@ -8,6 +8,10 @@ Public Class FrmScanKeys
         ' Add this line after InitializeComponent()
         BS.DataSource = Data.DETAILTOTAL
         DGDetail.DataSource = BS.List
+        ' Mono's grid throws on a change of its list until it has a window handle. The throw keeps
+        ' the change from the scan screen's grid, which listens after this one, so the handle is
+        ' made now.
+        Dim handle As IntPtr = DGDetail.Handle
 
 
     End Sub

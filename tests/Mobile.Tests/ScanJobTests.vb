@@ -90,6 +90,28 @@ Public Class ScanJobTests
     End Sub
 
     <Fact>
+    Public Sub AScanScreenOpenedAgainCountsInTheBinOfTheNextTransaction()
+        Run(Sub()
+                Start()
+                WriteTxn("Imports", "3001", 0, DT("A100", "111", 1, 0))
+                WriteTxn("Imports", "3005", 0, DT("HAMMER", "777777", 4, 0, "S1", "B1"), DT("HAMMER", "777777", 2, 0, "S2", "B9"), DT("NAILS", "888888", 10, 0))
+                System.IO.File.WriteAllText(Path.Combine(AppFile("Imports"), "SITES.txt"), String.Join(vbCrLf, "S1" & vbTab & "Main", "S2" & vbTab & "Back", "B1" & vbTab & "S1" & vbTab & "Shelf 1", "B9" & vbTab & "S2" & vbTab & "Shelf 9", ""))
+                Click("BtGet")
+                Click("BtExit")
+                Scan("3001")
+                Click("BtScan")
+                Answer("Yes")
+                Click("BtCancel")
+
+                Scan("3005", "Back")
+                Click("BtScan")
+                Scan("777777")
+                Click("BtDone")
+                Assert.Contains(DataLines("T3005.txt"), Function(l) l.StartsWith(String.Join(vbTab, "DT", "HAMMER", "777777", "HAMMER item", "Shelf HAMMER", "2", "1")) AndAlso l.EndsWith(vbTab & "B9"))
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub KeypadScreenCountsAScannedItemWithAScannedQuantity()
         Run(Sub()
                 Start()
