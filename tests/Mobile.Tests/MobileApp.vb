@@ -175,6 +175,19 @@ Public NotInheritable Class MobileApp
         Return String.Join(vbTab, "DT", name, bar, name & " item", "Shelf " & name, CStr(qty), CStr(cnt), "False", "False", "ea", site, "1", CStr(qty), bin)
     End Function
 
+    ''' <summary>A DT line whose item takes serial numbers.</summary>
+    Public Shared Function SerialDT(ByVal name As String, ByVal bar As String, ByVal qty As Integer) As String
+        Return DT(name, bar, qty, 0).Replace(vbTab & "False" & vbTab & "False" & vbTab, vbTab & "True" & vbTab & "False" & vbTab)
+    End Function
+
+    ''' <summary>Saves the settings screen's keypad choice, which picks the screen that Scan opens.</summary>
+    Public Shared Sub SaveScanKeys(ByVal keys As Boolean)
+        Click("MuSettings")
+        CType(Member(Top, "ChScanKeys"), CheckBox).Checked = keys
+        Click("BtSave")
+        Click("BtClose")
+    End Sub
+
     ''' <summary>The lines of a file in the data folder.</summary>
     Public Shared Function DataLines(ByVal name As String) As String()
         Return File.ReadAllText(Path.Combine(AppFile("DATA"), name)).Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)

@@ -137,7 +137,7 @@ Public Class ScanJobTests
     Public Sub DetailTakesScannedSerialNumbersUpToTheCount()
         Run(Sub()
                 Start()
-                WriteTxn("Imports", "1001", 1, DT("A100", "111", 2, 0).Replace(vbTab & "False" & vbTab & "False" & vbTab, vbTab & "True" & vbTab & "False" & vbTab))
+                WriteTxn("Imports", "1001", 1, SerialDT("A100", "111", 2))
                 Click("BtGet")
                 Click("BtExit")
                 Click("BtScan")

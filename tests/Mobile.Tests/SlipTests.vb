@@ -5,11 +5,6 @@ Imports Mobile.Tests.MobileApp
 ''' </summary>
 Public Class SlipTests
 
-    ''' <summary>A DT line whose item takes serial numbers.</summary>
-    Private Shared Function SerialDT(ByVal name As String, ByVal bar As String, ByVal qty As Integer) As String
-        Return DT(name, bar, qty, 0).Replace(vbTab & "False" & vbTab & "False" & vbTab, vbTab & "True" & vbTab & "False" & vbTab)
-    End Function
-
     Private Shared Sub GetTxn(ByVal mode As Integer, ByVal ParamArray lines() As String)
         WriteTxn("Imports", "2001", mode, lines)
         Click("BtGet")
@@ -25,10 +20,7 @@ Public Class SlipTests
         Run(Sub()
                 Start()
                 GetTxn(5, SerialDT("A100", "111", 2))
-                Click("MuSettings")
-                CType(Member(Top, "ChScanKeys"), CheckBox).Checked = True
-                Click("BtSave")
-                Click("BtClose")
+                SaveScanKeys(True)
                 Click("BtScan")
                 Click("BtAdd")
                 Assert.IsType(Of FrmDetail)(Top)
@@ -89,10 +81,7 @@ Public Class SlipTests
         Run(Sub()
                 Start()
                 GetTxn(0, DT("A100", "111", 2, 0), DT("B200", "222", 1, 0))
-                Click("MuSettings")
-                CType(Member(Top, "ChScanKeys"), CheckBox).Checked = True
-                Click("BtSave")
-                Click("BtClose")
+                SaveScanKeys(True)
                 Click("BtScan")
                 Click("Bt2")
                 Click("BtAdd")
@@ -174,10 +163,7 @@ Public Class SlipTests
                 Start()
                 GetTxn(0, DT("A100", "111", 2, 0))
                 For Each keys As Boolean In New Boolean() {False, True}
-                    Click("MuSettings")
-                    CType(Member(Top, "ChScanKeys"), CheckBox).Checked = keys
-                    Click("BtSave")
-                    Click("BtClose")
+                    SaveScanKeys(keys)
                     Click("BtScan")
                     Dim g As DataGrid = CType(Member(Top, "DGDetail"), DataGrid)
                     Assert.Equal({"A100", "2"}, {g(0, 0).ToString(), g(0, 1).ToString()})
