@@ -27,6 +27,8 @@ Public Class FileXmlDocument
 
   Public Sub Load(ByVal s As Stream)
     Dim rdr = New XmlTextReader(s)
+    ' External entities are not fetched: the document comes from outside.
+    rdr.XmlResolver = Nothing
     If rdr.ReadToFollowing("FILES") Then
       ' A missing, empty or non-numeric Version becomes -1, which the writer leaves out, so it
       ' round-trips as absent.
@@ -116,13 +118,13 @@ Public Class FileXmlDocument
       ReadFullFile = st.ReadToEnd()
       Exit Function
     Catch ex As Exception
+      Throw
     Finally
       Try
         st.Close()
       Catch ex As Exception
       End Try
     End Try
-    ' Any read failure returns an empty string, so an unreadable file looks like an empty one.
     ReadFullFile = String.Empty
   End Function
 
@@ -132,6 +134,7 @@ Public Class FileXmlDocument
       st = New StreamWriter(pathname, False)
       st.Write(content)
     Catch ex As Exception
+      Throw
     Finally
       Try
         st.Close()

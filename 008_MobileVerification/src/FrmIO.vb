@@ -550,11 +550,15 @@ Public Class FrmIO
             Dim laxdc As New LastImport
             ' The office data is rewritten only when its version or time differs from the last
             ' recorded import. The record is saved only after the write, so a failed write is
-            ' retried next time.
+            ' shown and retried next time, and the transactions are still imported.
             If Not (od Is Nothing) AndAlso (laxdc.Equals(od) = False) Then
-                od.WriteToDirectory(Me.DirPath, New FileXmlDocument.CountUpdate(AddressOf updatecount))
-                laxdc.[set](od)
-                laxdc.Save()
+                Try
+                    od.WriteToDirectory(Me.DirPath, New FileXmlDocument.CountUpdate(AddressOf updatecount))
+                    laxdc.[set](od)
+                    laxdc.Save()
+                Catch ex As Exception
+                    MsgBox(ex.Message)
+                End Try
             End If
             srv = Nothing
 

@@ -481,36 +481,41 @@ Public Class FrmMain
                     End If
                     CmbTxn.Text = dataT.FindByREFN(m_BCFStart & e.Scan & m_BCFStop).REFN
                 Catch ex As Exception
-                    Dim iComp As IComparer = New NumericComparer
+                    ' A scan that is not a number while the references are compared as numbers,
+                    ' or a scan with no invoice listed, selects nothing.
+                    Try
+                        Dim iComp As IComparer = New NumericComparer
 
-                    If m_BCFont Then
-                        'we do the tricky find next in bcf
+                        If m_BCFont Then
+                            'we do the tricky find next in bcf
+                            For Each row As ScanData.TRANSRow In dataT.Rows
+                                If row.REFN.StartsWith(m_BCFStart) AndAlso _
+                                    row.REFN.EndsWith(m_BCFStop) Then
+                                    ' If any reference carries the wrapper, comparison switches from
+                                    ' numeric to text with the wrapper ignored.
+                                    iComp = New IgnoreBCFComparer(m_BCFStart, m_BCFStop)
+                                    Exit For
+                                End If
+                            Next
+                        End If
+
+                        ' BS is sorted by REFN, so this starts from the first invoice in sort order.
+                        Dim res As String = CType(CType(CmbTxn.Items(0), DataRowView).Row, ScanData.TRANSRow).REFN
+
+                        ' Keeps the largest reference that is not above the scan. The second test lets
+                        ' any such row replace a starting value that is above the scan. For example,
+                        ' with references 100, 205 and 300, a scan of 250 selects 205.
                         For Each row As ScanData.TRANSRow In dataT.Rows
-                            If row.REFN.StartsWith(m_BCFStart) AndAlso _
-                                row.REFN.EndsWith(m_BCFStop) Then
-                                ' If any reference carries the wrapper, comparison switches from
-                                ' numeric to text with the wrapper ignored.
-                                iComp = New IgnoreBCFComparer(m_BCFStart, m_BCFStop)
-                                Exit For
+                            If iComp.Compare(e.Scan, row.REFN) >= 0 Then
+                                If iComp.Compare(row.REFN, res) >= 0 OrElse _
+                                    iComp.Compare(e.Scan, res) < 0 Then
+                                    res = row.REFN
+                                End If
                             End If
                         Next
-                    End If
-
-                    ' BS is sorted by REFN, so this starts from the first invoice in sort order.
-                    Dim res As String = CType(CType(CmbTxn.Items(0), DataRowView).Row, ScanData.TRANSRow).REFN
-
-                    ' Keeps the largest reference that is not above the scan. The second test lets
-                    ' any such row replace a starting value that is above the scan. For example,
-                    ' with references 100, 205 and 300, a scan of 250 selects 205.
-                    For Each row As ScanData.TRANSRow In dataT.Rows
-                        If iComp.Compare(e.Scan, row.REFN) >= 0 Then
-                            If iComp.Compare(row.REFN, res) >= 0 OrElse _
-                                iComp.Compare(e.Scan, res) < 0 Then
-                                res = row.REFN
-                            End If
-                        End If
-                    Next
-                    CmbTxn.Text = res
+                        CmbTxn.Text = res
+                    Catch
+                    End Try
                 End Try
             End Try
             dataT = Nothing

@@ -39,8 +39,8 @@ Public Class FrmScan
 #Region " Keyboard Handleing "
 
     Private Sub FrmScan_HotKeyPressed(ByVal key As Integer) Handles Me.HotKeyPressed
-        ' Key 1 opens View, key 2 sorts, and key 3 opens Detail when that menu is shown. Any other
-        ' key acts as Tab.
+        ' Key 1 opens View, key 2 sorts, and key 3 opens Detail when that menu is shown and
+        ' enabled. Any other key acts as Tab.
         Select Case key
             Case 1
                 MuView.Pop()
@@ -48,7 +48,7 @@ Public Class FrmScan
                 MuSort_Click(Me, EventArgs.Empty)
             Case 3
                 If Mu.MenuItems.Contains(MuDetail) Then
-                    MuDetail_Click(Me, EventArgs.Empty)
+                    If MuDetail.Enabled Then MuDetail_Click(Me, EventArgs.Empty)
                 Else
                     FrmScan_TabPress()
                 End If
@@ -75,6 +75,9 @@ Public Class FrmScan
 #Region " General Form Functions "
 
     Public Sub UpdateBinFilter()
+        ' Saved before the filters change, because each change can move the combo selection and,
+        ' through UpdateBin, overwrite CurrentBin.
+        Dim bin As String = Base.CurrentBin
         BSBin.DataSource = Base.Data.BINS
         CmbBin.DataSource = BSBin
         CmbBin.DisplayMember = "NAME"
@@ -83,7 +86,6 @@ Public Class FrmScan
         ' matches more than once, the last match wins.
         BSBin.Filter = "SITE = ''"
         BSBin.Sort = "ORD"
-        Dim bin As String = Base.CurrentBin
         Dim bins As String = "SITE = '" & Base.CurrentSite & "'"
         If BSBin.Filter <> bins Then BSBin.Filter = bins
         Dim index As Object = 0

@@ -26,7 +26,7 @@ Public Class FrmScanKeys
             Case 3
                 ' MuDetail may be absent from the menu, in which case the key acts as Tab.
                 If Mu.MenuItems.Contains(MuDetail) Then
-                    MuDetail_Click(Me, EventArgs.Empty)
+                    If MuDetail.Enabled Then MuDetail_Click(Me, EventArgs.Empty)
                 Else
                     FrmScanKeys_TabPress()
                 End If
@@ -58,15 +58,15 @@ Public Class FrmScanKeys
         End Set
     End Property
     Public Sub UpdateBinFilter()
+        ' Saved before the filters change, because each change can move the combo selection and,
+        ' through UpdateBin, overwrite CurrentBin.
+        Dim location As String = CurrentBin
         BSBin.DataSource = Data.BINS
         BSBin.Filter = "SITE = ''"
         BSBin.Sort = "ORD"
         CmbBin.DataSource = BSBin
         CmbBin.DisplayMember = "NAME"
         CmbBin.ValueMember = "BIN"
-        ' Saved before the filter change, because that change can move the combo selection and,
-        ' through UpdateBin, overwrite CurrentBin.
-        Dim location As String = CurrentBin
         Dim filter As String = String.Format("SITE = '{0}'", CurrentSite)
 
 

@@ -688,9 +688,11 @@ Public Class Ftp
             If Not isOpen Then Exit Property
             CheckOpen("Set CDW")
             If IsStorageOpen Then
-                ' Stored with a trailing slash so MakeCardPath can append a file name directly.
-                ' For example, "data" becomes "data/". The value replaces m_dir rather than being
-                ' resolved against it, and the folder is not checked for existence.
+                ' Stored with a leading and a trailing slash so MakeCardPath can join it to the
+                ' storage root and append a file name directly. For example, "data" becomes
+                ' "/data/". The value replaces m_dir rather than being resolved against it, and the
+                ' folder is not checked for existence.
+                If Not (value.StartsWith("/") OrElse value.StartsWith("\")) Then value = "/" & value
                 If value.EndsWith("/") Then
                     m_dir = value
                 Else

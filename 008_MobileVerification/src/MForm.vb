@@ -350,7 +350,7 @@ Public Class MForm
         Return (s.ToString = "PocketPC")
 
     End Function
-    <DllImport("Coredll.dll", EntryPoint:="SystemParametersInfoW", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
+    <DllImport("Coredll.dll", EntryPoint:="SystemParametersInfoW", ExactSpelling:=True, CharSet:=CharSet.Unicode, SetLastError:=True)> _
     Private Shared Function SystemParamtersInfo( _
             ByVal cmd As Integer, _
             ByVal strlen As Integer, _

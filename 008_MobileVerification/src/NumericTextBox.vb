@@ -63,9 +63,9 @@ Public Class NumericTextBox
         End If
     End Sub
     Public Sub Bksp()
-        ' The leading "0" keeps a single character from becoming empty, so "7" turns into "07" and
-        ' then "0".
-        Dim dT As String = "0" & Me.Text
+        ' The leading "0", put after a negative sign, keeps a single digit from becoming empty, so
+        ' "7" turns into "07" and then "0", and "-12" into "-012" and then "-01".
+        Dim dT As String = Me.Text.Insert(If(Me.Text.StartsWith(CultureInfo.CurrentCulture.NumberFormat.NegativeSign), 1, 0), "0")
         dT = dT.Substring(0, dT.Length - 1)
 
         If CInt(dT) < Minimum Then

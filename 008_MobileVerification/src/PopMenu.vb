@@ -163,7 +163,7 @@ Public Class PopMenu
         End If
     End Sub
 
-    <DllImport("Coredll.dll", EntryPoint:="SystemParametersInfoW", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
+    <DllImport("Coredll.dll", EntryPoint:="SystemParametersInfoW", ExactSpelling:=True, CharSet:=CharSet.Unicode, SetLastError:=True)> _
     Private Shared Function SystemParamtersInfo( _
             ByVal cmd As Integer, _
             ByVal strlen As Integer, _

@@ -536,11 +536,17 @@ Partial Public Class ScanData
 
                 detail = FindByNAMESITEBIN(r.NAME, site, bin)
                 stotal = FindByNAMESITEBIN(r.NAME, String.Empty, String.Empty)
+                ' As in AddScan, the site total, or the row in the site's unassigned bin, comes
+                ' before the general total.
+                Dim dtotal As DETAILRow = FindByNAMESITEBIN(r.NAME, site, String.Empty)
+                Dim unassigned As BINSRow = CType(Me.DataSet, ScanData).BINS.FindUnassigned(site)
+                If dtotal Is Nothing AndAlso unassigned IsNot Nothing Then dtotal = FindByNAMESITEBIN(r.NAME, site, unassigned.BIN)
+                If dtotal IsNot Nothing AndAlso dtotal IsNot detail Then stotal = dtotal
                 ' Removing from a site and bin that has no row changes nothing.
                 If detail IsNot Nothing Then
                     detail.CNT -= aqty
-                    ' QTY above SQTY is the borrowed part. Only that part goes back to the general
-                    ' total, and only up to the removed amount.
+                    ' QTY above SQTY is the borrowed part. Only that part goes back to the total it
+                    ' was borrowed from, and only up to the removed amount.
                     If (stotal IsNot Nothing) AndAlso (detail.QTY <> detail.SQTY) Then
                         ' Example: QTY 8, SQTY 5. Removing 2 returns 2 and leaves QTY 6. Removing
                         ' 4 returns 3 and resets QTY to 5.
@@ -639,9 +645,9 @@ Partial Public Class ScanData
                 Catch ex2 As Exception
                 End Try
             End Try
-            ' At least 8 fields are required, and field 0 is not used. Field 6 must convert to
-            ' Short, or the exception leaves Fill.
-            If (Not fields Is Nothing) AndAlso (fields.Length >= 8) Then
+            ' At least 8 fields are required, and field 0 is not used. A file whose field 6 is not
+            ' a Short is skipped too.
+            If (Not fields Is Nothing) AndAlso (fields.Length >= 8) AndAlso Short.TryParse(fields(6), Nothing) Then
                 If headr Is Nothing Then
                     AddTRANSRow(fields(1), fields(2), fields(3), fields(4), fields(5), CType(fields(6), Short), fields(7), file, True)
                 Else

@@ -184,10 +184,11 @@ Partial Public Class ScanData
             Dim sw As StreamWriter = Nothing
             Try
                 ' False overwrites the file with the full current content. An open or write
-                ' failure is swallowed, so the caller gets no exception.
+                ' failure reaches the caller, so the check is not taken as saved.
                 sw = New StreamWriter(FILENAME, False)
                 sw.Write(sb.ToString)
             Catch ex As Exception
+                Throw
             Finally
                 Try
                     ' sw is Nothing if the constructor threw. The Catch absorbs the resulting

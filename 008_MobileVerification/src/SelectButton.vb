@@ -180,6 +180,7 @@ Public Class SelectButton
                 RaiseEvent MoveRight(Me)
             Case Else
                 e.Handled = False
+                MyBase.OnKeyDown(e)
         End Select
     End Sub
 

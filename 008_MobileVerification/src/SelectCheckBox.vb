@@ -74,6 +74,7 @@ Public Class SelectCheckBox
                 RaiseEvent MoveRight(Me)
             Case Else
                 e.Handled = False
+                MyBase.OnKeyDown(e)
         End Select
     End Sub
 

@@ -1,6 +1,7 @@
 /* Stand-in for the coredll.dll functions of the handheld program (platform type, battery, named
  * mutex, message text): answers from this Linux machine and writes one line per call
- * to standard error. Strings arrive as UTF-8 (the callers marshal them as ANSI). */
+ * to standard error. Strings arrive as UTF-8 (the callers marshal them as ANSI), except where a
+ * function says otherwise. */
 #include <errno.h>
 #include <fcntl.h>
 #include <stdint.h>
@@ -12,15 +13,19 @@
 #define SPI_GETPLATFORMTYPE 257
 #define ERROR_ALREADY_EXISTS 183
 
-int SystemParametersInfoW(int action, int param, char *buf, int winini)
+/* The platform type comes back in UTF-16, as the W function gives it. */
+int SystemParametersInfoW(int action, int param, uint16_t *buf, int winini)
 {
+    /* A desktop window under X, not a Pocket PC: the forms keep their menu at the top. */
+    static const char platform[] = "Linux";
     int ok = 0;
     if (action == SPI_GETPLATFORMTYPE && buf && param > 0) {
-        /* A desktop window under X, not a Pocket PC: the forms keep their menu at the top. */
-        snprintf(buf, param, "%s", "Linux");
+        int i;
+        for (i = 0; platform[i] && i < param - 1; i++) buf[i] = (uint16_t)platform[i];
+        buf[i] = 0;
         ok = 1;
     }
-    fprintf(stderr, "coredll: SystemParametersInfoW(%d) = %d%s%s\n", action, ok, ok ? " " : "", ok ? buf : "");
+    fprintf(stderr, "coredll: SystemParametersInfoW(%d) = %d%s%s\n", action, ok, ok ? " " : "", ok ? platform : "");
     return ok;
 }
 

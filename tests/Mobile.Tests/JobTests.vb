@@ -70,6 +70,8 @@ Public Class JobTests
                 Click("BtGet")
                 Assert.IsType(Of FrmIO)(Top)
                 Assert.Equal("Settings" & vbCrLf & "Site List" & vbCrLf & "1001", CType(Member(Top, "txtList"), Control).Text)
+                ' A file whose header has no number for its mode is not listed.
+                File.WriteAllText(Path.Combine(AppFile("Imports"), "T1009.txt"), String.Join(vbTab, "HD", "TX1009", "1009", "Customer 1009", "12/01/2026", "Open", "X", "Q*#") & vbCrLf)
                 Click("BtExit")
                 Assert.IsType(Of FrmMain)(Top)
                 Assert.Empty(Directory.GetFiles(AppFile("Imports")))
@@ -77,6 +79,7 @@ Public Class JobTests
                 Assert.True(File.Exists(Path.Combine(AppFile("DATA"), "SITES.txt")))
                 Assert.Equal("1001", CType(Member(Top, "CmbTxn"), ComboBox).Text)
                 Assert.Equal("Customer 1001", CType(Member(Top, "LblCustomer"), Control).Text)
+                Assert.Equal(1, CType(Member(Top, "CmbTxn"), ComboBox).Items.Count)
                 Assert.True(CType(Member(Top, "PanSite"), Control).Visible)
             End Sub)
     End Sub
@@ -154,6 +157,9 @@ Public Class JobTests
                 Click("BtGet")
                 Click("BtExit")
                 Click("BtScan")
+                ' Detail is disabled until the item is counted, and so is its key.
+                Invoke("FrmScan_HotKeyPressed", 3)
+                Assert.IsType(Of FrmScan)(Top)
                 AddRow(0, 2)
                 Click("MuDetail")
                 Assert.IsType(Of FrmDetail)(Top)
@@ -289,6 +295,15 @@ Public Class JobTests
                 Start(clean:=False)
                 Assert.StartsWith("Unsaved work detected", Boxes(0))
                 Assert.IsType(Of FrmScan)(Top)
+                ' A Done that cannot write the file fails and keeps the count to recover.
+                Dim txn As String = Path.Combine(AppFile("DATA"), "T1001.txt")
+                Dim saved As String = File.ReadAllText(txn)
+                File.Delete(txn)
+                Directory.CreateDirectory(txn)
+                Assert.ThrowsAny(Of Exception)(Sub() Click("BtDone"))
+                Assert.True(File.Exists(AppFile("state.sav")))
+                Directory.Delete(txn)
+                File.WriteAllText(txn, saved)
                 Click("BtDone")
                 Assert.Equal("Short", Status())
                 Assert.StartsWith(String.Join(vbTab, "DT", "A100", "111", "A100 item", "Shelf A100", "2", "2"), DataLines("T1001.txt")(1))

@@ -176,8 +176,8 @@ Public NotInheritable Class MobileApp
     End Function
 
     ''' <summary>A DT line whose item takes serial numbers.</summary>
-    Public Shared Function SerialDT(ByVal name As String, ByVal bar As String, ByVal qty As Integer) As String
-        Return DT(name, bar, qty, 0).Replace(vbTab & "False" & vbTab & "False" & vbTab, vbTab & "True" & vbTab & "False" & vbTab)
+    Public Shared Function SerialDT(ByVal name As String, ByVal bar As String, ByVal qty As Integer, Optional ByVal site As String = "", Optional ByVal bin As String = "") As String
+        Return DT(name, bar, qty, 0, site, bin).Replace(vbTab & "False" & vbTab & "False" & vbTab, vbTab & "True" & vbTab & "False" & vbTab)
     End Function
 
     ''' <summary>Saves the settings screen's keypad choice, which picks the screen that Scan opens.</summary>

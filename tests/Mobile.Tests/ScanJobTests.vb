@@ -43,6 +43,9 @@ Public Class ScanJobTests
     Public Sub MainScreenPicksATransactionByItsScannedRefThenASiteByName()
         Run(Sub()
                 Start()
+                ' With no transaction listed, a scan selects nothing.
+                Scan("1005")
+                Assert.Equal("", Text("CmbTxn"))
                 WriteTxn("Imports", "1001", 0, DT("A100", "111", 1, 0))
                 WriteTxn("Imports", "1005", 0, DT("A100", "111", 1, 0))
                 WriteTxn("Imports", "*1020*", 0, DT("A100", "111", 1, 0))

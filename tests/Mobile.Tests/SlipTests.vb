@@ -52,6 +52,30 @@ Public Class SlipTests
     End Sub
 
     <Fact>
+    Public Sub ASerialNumberRemovedInABinGivesBackWhatTheSiteTotalLent()
+        Run(Sub()
+                Start()
+                File.WriteAllText(Path.Combine(AppFile("Imports"), "SITES.txt"), "S1" & vbTab & "Front" & vbCrLf & "B1" & vbTab & "S1" & vbTab & "Shelf 1" & vbCrLf)
+                GetTxn(5, SerialDT("A100", "111", 1, "S1", "B1"), SerialDT("A100", "111", 3, "S1"))
+                CType(Member(Top, "CmbSites"), ComboBox).SelectedIndex = 0
+                Click("BtScan")
+                Assert.Equal("B1", Base.CurrentBin)
+                Click("BtAdd")
+                SetValue("SN1")
+                Click("MuAdd")
+                SetValue("SN2")
+                Click("MuAdd")
+                SetValue("SN2")
+                Click("MuRemove")
+                Click("MuDone")
+                Click("BtDone")
+                Dim lines() As String = DataLines("T2001.txt")
+                Assert.Contains(lines, Function(l) l.StartsWith(String.Join(vbTab, "DT", "A100", "111", "A100 item", "Shelf A100", "1", "1")) AndAlso l.EndsWith(vbTab & "B1"))
+                Assert.Contains(lines, Function(l) l.StartsWith(String.Join(vbTab, "DT", "A100", "111", "A100 item", "Shelf A100", "3", "0")) AndAlso l.EndsWith(vbTab & "S1" & vbTab & "1" & vbTab & "3" & vbTab))
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub RecoveryAfterASerialNumberWasRemovedKeepsTheLowerCount()
         Run(Sub()
                 Start()

@@ -158,11 +158,31 @@ Public Class TransferTests
                     Click("BtExit")
                     Assert.False(File.Exists(txn))
                     store.Put(S3Store.User & "/officedata.xml", office.Replace("Version=""3""", "Version=""4"""))
+                    ' A file that cannot be written is shown, and the office data is taken in again next time.
+                    Dim blocked As String = Path.Combine(AppFile("Imports"), "SITES.txt")
+                    Directory.CreateDirectory(blocked)
+                    Click("BtGet")
+                    Click("BtExit")
+                    Assert.Single(Boxes)
+                    Assert.Contains("Version=""3""", Base.GetSetting("S3ImportVer", ""))
+                    Directory.Delete(blocked)
                     Click("BtGet")
                     Click("BtExit")
                     Assert.True(File.Exists(txn))
                 End Sub)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub OnAStorageCardTheFilesAreReadFromTheFolderSetAsCurrent()
+        Dim card As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(Path.Combine(card, "in"))
+        File.WriteAllText(Path.Combine(card, "in", "T1.txt"), "")
+        Dim fp As New Ftp
+        fp.Open(card)
+        fp.CWD = "in"
+        Assert.Equal(New String() {"T1.txt"}, fp.GetFiles(""))
+        Directory.Delete(card, True)
     End Sub
 
     <Fact>
