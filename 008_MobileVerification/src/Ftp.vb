@@ -542,6 +542,9 @@ Public Class Ftp
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub Open()
+        ' An earlier connection or card folder is closed first, so its handles are released and
+        ' the new connection is the one used.
+        Close()
         ' The default callback is restored so that a callback left from an earlier
         ' Open(Connection, ...) is not applied to the handle this overload creates.
         m_callback = New CloseHandle(AddressOf Me.DefaultCloseCallback)
@@ -563,7 +566,10 @@ Public Class Ftp
             INTERNET_SERVICE_FTP, m_flags, 0)
 
         If Not isFtpOpen Then
-            Throw New WindowsException()
+            ' The error is read before Close releases the internet handle and replaces it.
+            Dim ex As New WindowsException()
+            Close()
+            Throw ex
         End If
     End Sub
     ''' <summary>
@@ -1011,8 +1017,8 @@ Public Class Ftp
         End Property
         Public ReadOnly Property FileSize() As Long
             Get
-                Return BitConverter.ToInt32(Data, 28) + _
-                    (BitConverter.ToInt32(Data, 32) << 0)
+                Return (CLng(BitConverter.ToUInt32(Data, 28)) << 32) + _
+                    BitConverter.ToUInt32(Data, 32)
             End Get
         End Property
         ''' <summary>
@@ -1037,10 +1043,10 @@ Public Class Ftp
         End Property
         Public ReadOnly Property dwReserved1() As Integer
             Get
-                If IsW Then
+                If Not IsW Then
                     Return BitConverter.ToInt32(Data, 40)
                 End If
-                ' Nothing as an Integer returns 0 when IsW is false.
+                ' Nothing as an Integer returns 0 when IsW is true, where the name starts at 40.
                 Return Nothing
             End Get
         End Property
