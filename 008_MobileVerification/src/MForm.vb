@@ -14,7 +14,7 @@ Public Class WindowsException
         FORMAT_MESSAGE_FROM_SYSTEM = &H1000
     End Enum
 
-    <DllImport("coredll.dll", EntryPoint:="FormatMessageW", ExactSpelling:=True, SetLastError:=True, CharSet:=CharSet.Ansi)> _
+    <DllImport("coredll.dll", EntryPoint:="FormatMessageW", ExactSpelling:=True, SetLastError:=True, CharSet:=CharSet.Unicode)> _
 Private Shared Function FormatMessage(ByVal dwflags As FormatMessageFlags, _
             ByVal lpsrc As IntPtr, ByVal dwMessageID As Integer, _
             ByVal dwLanguageID As Integer, _
