@@ -121,6 +121,7 @@ Public Class FrmMain
                     End If
                 Catch ex As Exception
                     m_lasttxn = String.Empty
+                    MsgBox(ex.Message)
                 End Try
         End Select
 

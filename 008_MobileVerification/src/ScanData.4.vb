@@ -9,8 +9,8 @@ Partial Public Class ScanData
 
         ''' <summary>
         ''' Rebuilds DETAIL and LINES for this transaction from its text file. The DETAIL totals are
-        ''' rebuilt only if every line parses; a bad line throws out of this method after the flag
-        ''' is reset.
+        ''' rebuilt only if the file is read and every line parses; a file that cannot be read or a
+        ''' bad line throws out of this method after the flag is reset.
         ''' </summary>
         Public Sub LoadFile()
             ' Stays set for the whole parse. The Finally below clears it even when a line fails to
@@ -19,8 +19,9 @@ Partial Public Class ScanData
             Try
                 CurRow = Me
                 m_litype = New LineItemDetailType(MODE)
-                ' A reload replaces the tables rather than appending to them. This also applies
-                ' when the file cannot be read: both tables are then left empty.
+                ' A reload replaces the tables rather than appending to them. When the file cannot
+                ' be read, both tables are left empty and the error is passed on, so no screen
+                ' opens on them and no save overwrites the file with them.
                 CType(Table.DataSet, ScanData).LINES.Rows.Clear()
                 CType(Table.DataSet, ScanData).DETAIL.Rows.Clear()
 
@@ -36,6 +37,7 @@ Partial Public Class ScanData
                     ' element, which ParseLine skips.
                     LineParts = Split(sr.ReadToEnd(), vbCrLf)
                 Catch ex As Exception
+                    Throw
                 Finally
                     Try
                         ' If the StreamReader constructor threw, sr is Nothing and Close raises an
@@ -46,8 +48,7 @@ Partial Public Class ScanData
                     End Try
                 End Try
 
-                ' LineParts stays Nothing when opening or reading the file failed. In that case no
-                ' rows are added.
+                ' A failure to open or read the file has thrown above, so LineParts is set here.
                 If Not LineParts Is Nothing Then
                     For Each line In LineParts
                         ParseLine(line, name)
@@ -56,7 +57,7 @@ Partial Public Class ScanData
             Finally
                 m_loading = False
             End Try
-            ' Runs after m_loading is cleared. It is not reached if ParseLine threw.
+            ' Runs after m_loading is cleared. It is not reached if the read or ParseLine threw.
             CType(Table.DataSet, ScanData).DETAILTOTAL.LoadFromDetail(CurrentSite)
         End Sub
 
