@@ -245,7 +245,7 @@ Public Class FrmSettings
             Dim SN As String = Ftp.PathCombine(fp.CWD, Scanner.SerialNumber)
             PB.Value = 4
             ' If MkDir or the directory change throws, CWD does not become SN, so the check below
-            ' skips the version upload.
+            ' skips the version upload and the success status.
             Try
                 fp.MkDir(SN)
                 PB.Value = 5
@@ -264,8 +264,8 @@ Public Class FrmSettings
                     fp.MkDir(SN)
                     PB.Value = 8
                     fp.PutFile(VersionFile, Ftp.PathCombine(SN, "Version.txt"), Ftp.FtpTranferTypes.ASCII)
+                    LblStatus.Text = "Ftp Connected Sucessfully"
                 End If
-                LblStatus.Text = "Ftp Connected Sucessfully"
             Catch ex As Exception
                 MsgBox(ex.Message)
                 LblStatus.Text = "Inventory Count Directory Not Found"
