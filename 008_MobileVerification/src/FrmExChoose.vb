@@ -13,9 +13,9 @@ Public Class FrmExChoose
         Sub New(ByVal r As ScanData.TRANSRow, ByVal ro As Boolean)
             MyBase.New(New String() {r.REFN, r.STATUS})
             m_r = r
-            ' Ticks are preset only in read-only mode, for rows whose status is Completed or
-            ' "Over". In edit mode every row starts unticked.
-            If ro Then
+            ' Ticks are preset only in edit mode, where the check boxes show, for rows whose
+            ' status is Completed or "Over". In read-only mode no row is ticked.
+            If Not ro Then
                 Select Case (r.STATUS)
                     Case Base.This.Completed, "Over"
                         Me.Checked = True
