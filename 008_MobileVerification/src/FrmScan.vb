@@ -768,7 +768,7 @@ Public Class FrmScan
         End Select
     End Sub
 
-    Private Sub ZoneQty_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtClear.GotFocus, BtAdd.GotFocus
+    Private Sub ZoneQty_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumTxtQty.GotFocus, BtClear.GotFocus, BtAdd.GotFocus
         z = ZonesType.Qty
     End Sub
 
