@@ -160,6 +160,7 @@ Partial Public Class ScanData
                     End If
                 End While
             Catch ex As Exception
+                Me.MarkAll() 'an unread file names no site, as a DT line without one
             Finally
                 Try : sr.Close() : Catch ex As Exception : End Try
             End Try
