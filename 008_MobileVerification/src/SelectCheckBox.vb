@@ -12,11 +12,12 @@ Public Class SelectCheckBox
     End Sub
 
     ''' <summary>
-    ''' Returns the stored color, not the highlight on screen. Setting it while focused is kept for
-    ''' later and does not clear the highlight.
+    ''' Returns the stored color, not the highlight on screen, or the base color until one is
+    ''' stored. Setting it while focused is kept for later and does not clear the highlight.
     ''' </summary>
     Public Overrides Property ForeColor() As System.Drawing.Color
         Get
+            If Me.m_forecolor.IsEmpty Then Return MyBase.ForeColor
             Return Me.m_forecolor
         End Get
         Set(ByVal Value As System.Drawing.Color)
@@ -28,6 +29,7 @@ Public Class SelectCheckBox
     End Property
     Public Overrides Property BackColor() As System.Drawing.Color
         Get
+            If Me.m_backcolor.IsEmpty Then Return MyBase.BackColor
             Return Me.m_backcolor
         End Get
         Set(ByVal Value As System.Drawing.Color)
