@@ -822,6 +822,7 @@ Partial Public Class QBPurchaseOrder
         Dim msgSetRes As Interop.QBFC10.IMsgSetResponse = sess.DoRequests(msgSetReq)
 
 
+        m_lastvendor = String.Empty
         If msgSetRes.ResponseList.GetAt(0).StatusCode = 0 Then ' no error
             ' Also records the vendor that SendItemReceipt will use.
             Dim poRet As Interop.QBFC10.IPurchaseOrderRet = msgSetRes.ResponseList.GetAt(0).Detail.GetAt(0)
