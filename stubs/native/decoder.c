@@ -161,12 +161,15 @@ int decGetLastDecodeTime(int *ms)
     return RESULT_SUCCESS;
 }
 
-/* The region's grey image: columns of bars taken from the bits of the last barcode. */
+/* The region's grey image: columns of bars taken from the bits of the last barcode. An empty
+ * region is a bad one. */
 int decGetIntellImage(const IntellImgDesc *d, unsigned char *image, int *length)
 {
     int width = d->width * d->resolution / 4 * 4, height = d->height * d->resolution;
     int rc = RESULT_SUCCESS;
-    if (d->offsetX + d->width > COLS || d->offsetY + d->height > ROWS) {
+    if (width <= 0 || height <= 0) {
+        rc = RESULT_ERR_BADREGION;
+    } else if (d->offsetX + d->width > COLS || d->offsetY + d->height > ROWS) {
         rc = RESULT_ERR_SMARTIMAGETOOLARGE;
     } else {
         pthread_mutex_lock(&lock);

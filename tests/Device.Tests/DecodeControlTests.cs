@@ -1,7 +1,10 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Reflection;
+using System.Text;
+using System.Threading;
 using System.Windows.Forms;
 using LANLETIX.DataCollection.Decoding;
 using LANLETIX.DataCollection.PDTDecoding;
@@ -21,7 +24,8 @@ namespace Device.Tests
         static void ScanFile(params string[] barcodes)
         {
             string file = Path.GetTempFileName();
-            File.WriteAllLines(file, barcodes);
+            // in Shift-JIS (code page 932), whose ASCII characters are the same bytes
+            File.WriteAllLines(file, barcodes, Encoding.GetEncoding(932));
             Environment.SetEnvironmentVariable("LANLETIX_SCANS", file);
         }
 
@@ -37,22 +41,28 @@ namespace Device.Tests
         [Fact]
         public void BlockingScanReturnsTheBarcodesInOrderThenNoDecode()
         {
-            ScanFile("4006381333931", "ITEM-7");
+            ScanFile("4006381333931", "ITEM-7", "\u30a2-1");
             using (var scanner = new DecodeControl { CodeIDDisplay = true, AimIDDisplay = true, ModifierDisplay = true, AutoLEDs = true, VirtualKeyMode = true })
             {
                 scanner.DecodeEvent += Decoded;
-                string log = NativeLog.During(() => { scanner.ScanBarcode(); scanner.ScanBarcode(); scanner.ScanBarcode(false); });
+                // a Japanese device, whose code page (932) gives the third barcode's first character two bytes
+                CultureInfo ui = Thread.CurrentThread.CurrentUICulture;
+                Thread.CurrentThread.CurrentUICulture = new CultureInfo("ja-JP");
+                string log;
+                try { log = NativeLog.During(() => { scanner.ScanBarcode(); scanner.ScanBarcode(); scanner.ScanBarcode(); scanner.ScanBarcode(false); }); }
+                finally { Thread.CurrentThread.CurrentUICulture = ui; }
 
-                Assert.Equal(3, results.Count);
+                Assert.Equal(4, results.Count);
                 Assert.Equal(Result.RESULT_SUCCESS, results[0].rResult);
                 Assert.Equal("4006381333931", results[0].pchMessage);
                 Assert.Equal("E", results[0].chSymLetter);
                 Assert.Equal("ITEM-7", results[1].pchMessage);
                 Assert.Equal(6, results[1].nLength);
-                Assert.Equal(Result.RESULT_ERR_NODECODE, results[2].rResult);
-                Assert.Null(results[2].pchMessage);
+                Assert.Equal("\u30a2-1", results[2].pchMessage);
+                Assert.Equal(Result.RESULT_ERR_NODECODE, results[3].rResult);
+                Assert.Null(results[3].pchMessage);
                 // the control shows the last barcode read with its code, aim and modifier, as asked
-                Assert.Equal("ITEM-7\r\nCodeID: c\r\nAimID: C\r\nModifier: 0", scanner.Text);
+                Assert.Equal("\u30a2-1\r\nCodeID: c\r\nAimID: C\r\nModifier: 0", scanner.Text);
                 Assert.Contains("pdtdevice: SetLedStatus(DecodeFront, GREEN)", log);
                 Assert.Contains("coredll: PlaySound(\".\\beep.wav\"", log);
                 Assert.Contains("coredll: PlaySound(\".\\buzz.wav\"", log);
@@ -73,11 +83,13 @@ namespace Device.Tests
                 Assert.Single(results);
                 Assert.Equal("A-1", results[0].pchMessage);
 
-                // A cancelled scan raises nothing and leaves the barcode for the next scan.
+                // A cancelled scan, even in continuous mode, raises nothing and leaves the barcode for the next scan.
+                scanner.ContinuousScan = true;
                 scanner.ScanBarcode(true);
                 scanner.CancelScanBarcode();
                 WaitFor(() => false, 0.5);
                 Assert.Single(results);
+                scanner.ContinuousScan = false;
                 scanner.ScanBarcode();
                 Assert.Equal("A-2", results[1].pchMessage);
             }
@@ -86,7 +98,7 @@ namespace Device.Tests
         [Fact]
         public void CaptureIQImageFillsTheRegion()
         {
-            ScanFile("IQ");
+            ScanFile("IQ", "B-1", "B-2", "B-3", "B-4", "B-5");
             using (var scanner = new DecodeControl())
             {
                 scanner.DecodeEvent += Decoded;
@@ -96,8 +108,12 @@ namespace Device.Tests
                 Assert.Equal(48 * 20, image().Length);
                 Assert.Contains((byte)0, image());
 
+                // a bad region uses up one of the five attempts, each reading a barcode
+                scanner.CaptureIQImage(new IntellImgDesc(1, 0, 0, 0, 20, 1));
+                Assert.Equal(Result.RESULT_ERR_BADREGION, results[1].rResult);
+
                 scanner.CaptureIQImage(new IntellImgDesc(1, 0, 0, 50, 20, 1));
-                Assert.Equal(Result.RESULT_ERR_NODECODE, results[1].rResult);
+                Assert.Equal(Result.RESULT_ERR_NODECODE, results[2].rResult);
                 Assert.Null(image());
             }
         }

@@ -71,7 +71,7 @@ namespace LANLETIX.DataCollection.PDTDecoding {
                     }
                 // Completion message for an asynchronous decode posted to decodeWin. The
                 // in-process flag is cleared first so that the continuous rescan below is not
-                // rejected as a scan already running.
+                // rejected as a scan already running; a cancelled scan is not started again.
                 case 14055: {
                         Result resultType = Result.RESULT_ERR_NODECODE;
                         try {
@@ -82,7 +82,7 @@ namespace LANLETIX.DataCollection.PDTDecoding {
                             m_pchMessage = new byte[4000];
                             resultType = DecodeDefs.decGetAsyncDecodeResult(m_pchMessage, ref m_chCodeID, ref m_chSymLetter, ref m_chSymModifier, ref m_nLength);
                             ProcessDecodeResult(resultType);
-                            if (ContinuousScan) {
+                            if (ContinuousScan && (resultType != Result.RESULT_ERR_CANCEL)) {
                                 AsyncronousScanBarcode();
                             }
                             trace.WriteLine("<OnMsgReceived");
@@ -199,7 +199,7 @@ namespace LANLETIX.DataCollection.PDTDecoding {
                 this.SendKeyData();
             }
             // In continuous mode the in-process flag stays as it is, because the caller either
-            // loops again or starts the next asynchronous scan.
+            // loops again or, unless the scan was cancelled, starts the next asynchronous scan.
             if (base.ContinuousScan) {
                 return;
             }
@@ -325,10 +325,9 @@ namespace LANLETIX.DataCollection.PDTDecoding {
             IntPtr hwnd = new IntPtr(base.VirtualKeyDest);
             if (VirtualKeyMode) {
                 int x;
-                // Characters are taken from the decoded string but counted by the byte length, so
-                // a code page that maps several bytes to one character makes the two counts
-                // differ.
-                for (x = 0; x < pDecodeMsg.nLength; x++) {
+                // Characters are counted by the decoded string's length, not by the byte length,
+                // which is larger where the code page maps several bytes to one character.
+                for (x = 0; x < pDecodeMsg.pchMessage.Length; x++) {
                     // A nonzero VirtualKeyDest posts WM_CHAR straight to that window; zero falls
                     // back to sendKeys for the focused control.
                     if (hwnd != IntPtr.Zero) {
@@ -474,9 +473,10 @@ namespace LANLETIX.DataCollection.PDTDecoding {
                         errorType = DecodeDefs.decGetIntellImage(this.m_intellImgDesc, base.bIqData, ref this.m_IQImageLength);
                         trace.WriteLine("<decGetIntellImage()");
 
-                        // A bad-region result retries without decrementing n, so the loop repeats
-                        // as long as the region stays bad.
+                        // A bad-region result retries, using up one of the five attempts like any
+                        // other failure.
                         if (errorType == Result.RESULT_ERR_BADREGION) {
+                            n--;
                             continue;
                         }
                         // An image too large for the buffer ends the capture at once.
