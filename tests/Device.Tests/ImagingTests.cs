@@ -1,6 +1,7 @@
 using System;
 using System.Drawing;
 using System.IO;
+using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using LANLETIX.DataCollection.Imaging;
 using LANLETIX.DataCollection.WinCE.Imaging;
@@ -62,7 +63,7 @@ namespace Device.Tests
                 string log = NativeLog.During(() => control.Profile = "Outdoor");
                 int off = log.IndexOf("imgUninitCamera() = 0");
                 Assert.True(off >= 0 && log.IndexOf("\"" + Profiles + "\", \"Outdoor\", 0) = 0") > off, log);
-                Assert.Equal(new[] { "Normal", "Outdoor" }, Array.ConvertAll(control.ProfileList, p => p.TrimEnd('\0')));
+                Assert.Equal(new[] { "Normal", "Outdoor" }, control.ProfileList);
                 control.Disconnect();
                 Assert.False(control.Connected);
 
@@ -260,12 +261,28 @@ namespace Device.Tests
                 Assert.NotEqual(control.ImageHandle, copy);
                 control.InvertImage();
                 control.CopyImage(copy);
+                // copying its own image keeps it
+                control.CopyImage(control.ImageHandle);
                 using (var image = Saved(control)) Assert.Equal(0, Grey(image, 10, 10));
 
                 var e = Assert.Throws<ImageException>(() => control.CopyImage(IntPtr.Zero));
                 Assert.Equal(ImgResult.imgErrorInvalidDIB, e.ResultCode);
             }
             finally { ImageDefs.imgUnloadHDIB(copy); Close(control); }
+        }
+
+        [Fact]
+        public void BitmapInfoGivesItsPalettesAddressAndPaddedRows()
+        {
+            Type type = typeof(ImageBase).Assembly.GetType("LANLETIX.DataCollection.Imaging.BITMAPINFO");
+            object info = Activator.CreateInstance(type, 50, 20, 256);
+            IntPtr palette = (IntPtr)type.GetField("bmiColors").GetValue(info);
+            Assert.NotEqual(IntPtr.Zero, palette);
+            Assert.Equal(200, Marshal.ReadByte(palette, 200 * 4 + 2));
+            Marshal.FreeHGlobal(palette);
+            // rows 50 pixels wide are padded to 52 bytes
+            object header = type.GetField("bmiHeader").GetValue(info);
+            Assert.Equal(52u * 20, header.GetType().GetField("biSizeImage").GetValue(header));
         }
 
         class Dragged : ImageControl

@@ -80,9 +80,8 @@ namespace LANLETIX.DataCollection.Imaging
 			biPlanes = 1;
 			biBitCount = 8;
 			biCompression = 0;	// always zero for windows
-			// This is valid only for 8-bit rows whose width is a multiple of 4, since DIB rows are
-			// padded to 4 bytes.
-			biSizeImage = (uint)width * (uint)height;
+			// Each 8-bit row is padded to a multiple of 4 bytes, as DIB rows are.
+			biSizeImage = (uint)((width + 3) / 4 * 4) * (uint)height;
 			biXPelsPerMeter = 0;
 			biYPelsPerMeter = 0;
 			biClrUsed = 256;	// full 8-bit palette
@@ -134,9 +133,10 @@ namespace LANLETIX.DataCollection.Imaging
 				colors[i*4+2] = (byte)i;
 			}
 
-			// This builds a pointer from the first colour byte's value, not from the array's
-			// address.
-			bmiColors = new IntPtr(colors[0]);
+			// The palette is copied into unmanaged memory, whose address the drawing API takes;
+			// whoever passes it on frees it with Marshal.FreeHGlobal.
+			bmiColors = Marshal.AllocHGlobal(colors.Length);
+			Marshal.Copy(colors, 0, bmiColors, colors.Length);
 		}
 	}
 }

@@ -127,6 +127,11 @@ namespace LANLETIX.DataCollection.Imaging
                     ImageDefs.LocalFree(workArea);
                     workArea = IntPtr.Zero;
                 }
+                if (framebufGdsHdc != IntPtr.Zero)
+                {
+                    ImageDefs.DeleteDC(framebufGdsHdc);
+                    framebufGdsHdc = IntPtr.Zero;
+                }
                 // Disconnect can throw through LastErrorCode. When that happens base.Dispose is
                 // not reached, including when this runs from the finalizer.
                 if (this.Connected)
@@ -559,8 +564,11 @@ namespace LANLETIX.DataCollection.Imaging
             }
 
             // The source is validated before the current image is unloaded, so an invalid source
-            // leaves the existing hDIB in place.
+            // leaves the existing hDIB in place. The control's own image is already in place, and
+            // unloading it would free the source before it is copied.
             LastErrorCode = ImageDefs.imgHDIBIsValid(hImgSource);
+            if (hImgSource == hDIB)
+                return;
             if (hDIB != IntPtr.Zero)
             {
                 ImageDefs.imgUnloadHDIB(hDIB);

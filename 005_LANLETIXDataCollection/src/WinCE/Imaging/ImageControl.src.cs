@@ -67,6 +67,7 @@ namespace LANLETIX.DataCollection.WinCE.Imaging
 
 			rect = new Rectangle(0, 0, Width-1, Height-1);
 			e.Graphics.DrawRectangle(pen, rect);
+			pen.Dispose();
 
 			if (Environment.OSVersion.Platform == PlatformID.WinCE)
 			{
@@ -102,6 +103,7 @@ namespace LANLETIX.DataCollection.WinCE.Imaging
 					}
 				}
 				designerBitmap.Dispose();
+				s.Close();
 			}
 		}
 
@@ -223,12 +225,12 @@ namespace LANLETIX.DataCollection.WinCE.Imaging
 				{
 					builder = new System.Text.StringBuilder();
 
-					// The whole 260-character slot is copied, so padding characters after the name
-					// stay in the string.
+					// The whole 260-character slot is copied, and the name ends at its first null
+					// character.
 					for (int j=0; j<MAX_PATH*2; j+=2)
 						builder.Append(BitConverter.ToChar(buffer, i*(MAX_PATH*2) + j));
 
-					retVal[i] = builder.ToString();
+					retVal[i] = builder.ToString().Split('\0')[0];
 				}
 
 				return retVal; 
