@@ -184,6 +184,16 @@ Partial Public Class ScanData
             Return CType(Me.Rows.Find(New Object() {NAME, SITE, BIN}), DETAILRow)
         End Function
 
+        ''' <summary>
+        ''' A row with an empty BIN is the site total. When there is none, the row in the site's
+        ''' unassigned bin takes that role.
+        ''' </summary>
+        Private Function FindSiteTotal(ByVal name As String, ByVal site As String) As DETAILRow
+            Dim unassigned As BINSRow = CType(Me.DataSet, ScanData).BINS.FindUnassigned(site)
+            FindSiteTotal = FindByNAMESITEBIN(name, site, String.Empty)
+            If FindSiteTotal Is Nothing AndAlso unassigned IsNot Nothing Then FindSiteTotal = FindByNAMESITEBIN(name, site, unassigned.BIN)
+        End Function
+
         Public Overloads Overrides Function Clone() As DataTable
             Dim cln As DETAILDataTable = DirectCast(MyBase.Clone, DETAILDataTable)
             ' This rebinds the column fields to the clone's own columns by name.
@@ -435,12 +445,7 @@ Partial Public Class ScanData
 
                 ds = CType(Me.DataSet, ScanData)
                 detail = FindByNAMESITEBIN(r.NAME, site, bin)
-                ' A row with an empty BIN is the site total. When there is none, the row in the
-                ' site's unassigned bin takes that role.
-                dtotal = FindByNAMESITEBIN(r.NAME, site, String.Empty)
-                If dtotal Is Nothing AndAlso ds.BINS.FindUnassigned(site) IsNot Nothing Then
-                    dtotal = FindByNAMESITEBIN(r.NAME, site, ds.BINS.FindUnassigned(site).BIN)
-                End If
+                dtotal = FindSiteTotal(r.NAME, site)
                 ' A row with empty SITE and BIN is the general total. Otherwise the unassigned bin
                 ' of the unspecified site is used, and either lookup may leave stotal Nothing.
                 stotal = FindByNAMESITEBIN(r.NAME, String.Empty, String.Empty)
@@ -538,9 +543,7 @@ Partial Public Class ScanData
                 stotal = FindByNAMESITEBIN(r.NAME, String.Empty, String.Empty)
                 ' As in AddScan, the site total, or the row in the site's unassigned bin, comes
                 ' before the general total.
-                Dim dtotal As DETAILRow = FindByNAMESITEBIN(r.NAME, site, String.Empty)
-                Dim unassigned As BINSRow = CType(Me.DataSet, ScanData).BINS.FindUnassigned(site)
-                If dtotal Is Nothing AndAlso unassigned IsNot Nothing Then dtotal = FindByNAMESITEBIN(r.NAME, site, unassigned.BIN)
+                Dim dtotal As DETAILRow = FindSiteTotal(r.NAME, site)
                 If dtotal IsNot Nothing AndAlso dtotal IsNot detail Then stotal = dtotal
                 ' Removing from a site and bin that has no row changes nothing.
                 If detail IsNot Nothing Then

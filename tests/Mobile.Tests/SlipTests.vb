@@ -15,6 +15,16 @@ Public Class SlipTests
         CType(Member(Top, "TxtValue"), TextBox).Text = value
     End Sub
 
+    ''' <summary>On the detail screen: adds SN1 and SN2, then removes SN2.</summary>
+    Private Shared Sub AddTwoSerialNumbersThenRemoveTheSecond()
+        SetValue("SN1")
+        Click("MuAdd")
+        SetValue("SN2")
+        Click("MuAdd")
+        SetValue("SN2")
+        Click("MuRemove")
+    End Sub
+
     <Fact>
     Public Sub AnItemThatAsksForDetailReturnsToTheKeypadScreen()
         Run(Sub()
@@ -61,12 +71,7 @@ Public Class SlipTests
                 Click("BtScan")
                 Assert.Equal("B1", Base.CurrentBin)
                 Click("BtAdd")
-                SetValue("SN1")
-                Click("MuAdd")
-                SetValue("SN2")
-                Click("MuAdd")
-                SetValue("SN2")
-                Click("MuRemove")
+                AddTwoSerialNumbersThenRemoveTheSecond()
                 Click("MuDone")
                 Click("BtDone")
                 Dim lines() As String = DataLines("T2001.txt")
@@ -83,12 +88,7 @@ Public Class SlipTests
                 Click("BtScan")
                 Click("BtAdd")
                 Assert.IsType(Of FrmDetail)(Top)
-                SetValue("SN1")
-                Click("MuAdd")
-                SetValue("SN2")
-                Click("MuAdd")
-                SetValue("SN2")
-                Click("MuRemove")
+                AddTwoSerialNumbersThenRemoveTheSecond()
                 Answer("Yes")
                 Start(clean:=False)
                 Assert.IsType(Of FrmScan)(Top)
