@@ -211,16 +211,16 @@ Public Class FrmIO
         Dim expectedsites As String = Path.Combine(DirPath, "SITES.txt")
         If (File.Exists(expectedsites)) Then
 
-            Dim targetsql As String = Path.Combine(ScanData.DataDir, Path.GetFileName(expectedsites))
-            If (File.Exists(targetsql)) Then
+            Dim targetSites As String = Path.Combine(ScanData.DataDir, Path.GetFileName(expectedsites))
+            If (File.Exists(targetSites)) Then
                 Try
                     ' File.Move does not overwrite, so the old copy is deleted first.
-                    File.Delete(targetsql)
+                    File.Delete(targetSites)
                 Catch ex As Exception
                 End Try
             End If
             Try
-                File.Move(expectedsites, targetsql)
+                File.Move(expectedsites, targetSites)
                 Timer_Tick(Me, New EventArgs)
             Catch ex As Exception
             End Try
@@ -234,15 +234,15 @@ Public Class FrmIO
         Dim expectedsettings As String = Path.Combine(DirPath, "SETTINGS.txt")
         If (File.Exists(expectedsettings)) Then
 
-            Dim targetsql2 As String = Path.Combine(ScanData.DataDir, Path.GetFileName(expectedsettings))
-            If (File.Exists(targetsql2)) Then
+            Dim targetSettings As String = Path.Combine(ScanData.DataDir, Path.GetFileName(expectedsettings))
+            If (File.Exists(targetSettings)) Then
                 Try
-                    File.Delete(targetsql2)
+                    File.Delete(targetSettings)
                 Catch ex As Exception
                 End Try
             End If
             Try
-                File.Move(expectedsettings, targetsql2)
+                File.Move(expectedsettings, targetSettings)
                 Timer_Tick(Me, New EventArgs)
             Catch ex As Exception
             End Try
@@ -547,15 +547,15 @@ Public Class FrmIO
             Catch ex As Exception
 
             End Try
-            Dim laxdc As New LastImport
+            Dim lastImport As New LastImport
             ' The office data is rewritten only when its version or time differs from the last
             ' recorded import. The record is saved only after the write, so a failed write is
             ' shown and retried next time, and the transactions are still imported.
-            If Not (od Is Nothing) AndAlso (laxdc.Equals(od) = False) Then
+            If Not (od Is Nothing) AndAlso (lastImport.Equals(od) = False) Then
                 Try
                     od.WriteToDirectory(Me.DirPath, New FileXmlDocument.CountUpdate(AddressOf updatecount))
-                    laxdc.[set](od)
-                    laxdc.Save()
+                    lastImport.[set](od)
+                    lastImport.Save()
                 Catch ex As Exception
                     MsgBox(ex.Message)
                 End Try
@@ -680,9 +680,9 @@ Public Class FrmIO
         ' LStat.txt is a single line of TXNID, tab, STATUS, tab pairs ending in the marker. Two
         ' rows give "1<tab>A<tab>2<tab>B<tab>##STOP##".
         otxt.Append("##STOP##")
-        Dim input As New IO.StreamWriter(System.IO.Path.Combine(DirPath, "LStat.txt"), False)
-        input.WriteLine(otxt.ToString)
-        input.Close()
+        Dim output As New IO.StreamWriter(System.IO.Path.Combine(DirPath, "LStat.txt"), False)
+        output.WriteLine(otxt.ToString)
+        output.Close()
     End Sub
 
     Private Sub MuReload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MuReload.Click
