@@ -490,24 +490,24 @@ Public Class Ftp
     Private Function FtpGetCurrentDirectory(ByVal hConnect As IntPtr, _
         ByRef lpszCurrentDirectory As String) As Boolean
         ' The buffer holds 300 characters, two bytes each for the W call: 300 * 2 = 600 bytes. The
-        ' call rewrites CurrentDirectory with the length it wrote, which limits the decode, and
+        ' call rewrites length with the number of characters it wrote, which limits the decode, and
         ' trailing nulls are trimmed.
-        Dim CurrentDirectory As Integer = 300
-        Dim Buffer(CurrentDirectory * 2 - 1) As Byte
+        Dim length As Integer = 300
+        Dim Buffer(length * 2 - 1) As Byte
         If IsW Then
-            ReDim Buffer(CurrentDirectory * 2 - 1)
-            If FtpGetCurrentDirectoryW(hConnect, Buffer, CurrentDirectory) Then
+            ReDim Buffer(length * 2 - 1)
+            If FtpGetCurrentDirectoryW(hConnect, Buffer, length) Then
                 lpszCurrentDirectory = System.Text.Encoding.Unicode.GetString( _
-                    Buffer, 0, 2 * CurrentDirectory).TrimEnd(New Char() {ChrW(0)})
+                    Buffer, 0, 2 * length).TrimEnd(New Char() {ChrW(0)})
                 Return True
             End If
         Else
             ' The single-byte entry point needs one byte per character, so the buffer shrinks to
             ' 300 bytes.
-            ReDim Buffer(CurrentDirectory - 1)
-            If FtpGetCurrentDirectoryA(hConnect, Buffer, CurrentDirectory) Then
+            ReDim Buffer(length - 1)
+            If FtpGetCurrentDirectoryA(hConnect, Buffer, length) Then
                 lpszCurrentDirectory = System.Text.Encoding.ASCII.GetString( _
-                    Buffer, 0, CurrentDirectory).TrimEnd(New Char() {ChrW(0)})
+                    Buffer, 0, length).TrimEnd(New Char() {ChrW(0)})
                 Return True
             End If
         End If
@@ -683,9 +683,9 @@ Public Class Ftp
                 End If
                 Return m_dir
             End If
-            Dim cboCdw As String = String.Empty
-            If FtpGetCurrentDirectory(hFtp, cboCdw) Then
-                Return cboCdw
+            Dim dir As String = String.Empty
+            If FtpGetCurrentDirectory(hFtp, dir) Then
+                Return dir
             End If
             Throw New WindowsException()
         End Get
@@ -793,25 +793,25 @@ Public Class Ftp
     ''' directories.
     ''' </summary>
     Private Function GetFilesOrDirectories(ByVal srch As String, ByVal isfile As Boolean) As String()
-        Dim FichAdd As Integer, FindFile As IntPtr
+        Dim count As Integer, FindFile As IntPtr
         Dim FindFileData As New FIND_DATA
-        Dim lpFindFileData() As String = {}
+        Dim names() As String = {}
         FindFile = FtpFindFirstFile(hFtp, srch, FindFileData.Data, 0, 0)
         If Not FindFile.Equals(IntPtr.Zero) Then
             ' Do/Loop Until processes the entry from FtpFindFirstFile before asking for the next
             ' one, so a single match is not lost.
             Do
                 If FindFileData.IsDirectory <> isfile Then
-                    ReDim Preserve lpFindFileData(FichAdd)
-                    lpFindFileData(FichAdd) = FindFileData.FileName
-                    FichAdd = FichAdd + 1
+                    ReDim Preserve names(count)
+                    names(count) = FindFileData.FileName
+                    count = count + 1
                 End If
             Loop Until Not InternetFindNextFile(FindFile, FindFileData.Data)
             ' The find handle is closed only when the search opened one.
             InternetCloseHandle(FindFile)
         End If
 
-        Return lpFindFileData
+        Return names
     End Function
     ''' <summary>
     ''' Puts a file on the remote system.
