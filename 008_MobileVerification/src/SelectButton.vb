@@ -4,8 +4,8 @@
 ''' </summary>
 Public Class SelectButton
 
-    Private oldcolor As System.Drawing.Color
-    Private oldcolor2 As System.Drawing.Color
+    Private oldForeColor As System.Drawing.Color
+    Private oldBackColor As System.Drawing.Color
     Private m_pressed As Boolean
     ''' <summary>
     ''' Shared by every SelectButton. Change Highlight only while no button has focus, or saved
@@ -15,8 +15,8 @@ Public Class SelectButton
     Public Shared Draw3D As Boolean = True
     Sub New()
         MyBase.New()
-        oldcolor = Nothing
-        oldcolor2 = Nothing
+        oldForeColor = Nothing
+        oldBackColor = Nothing
         m_pressed = False
         Me.InitializeComponent()
     End Sub
@@ -33,8 +33,8 @@ Public Class SelectButton
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
         MyBase.OnGotFocus(e)
         If Highlight Then
-            oldcolor = Me.ForeColor
-            oldcolor2 = Me.BackColor
+            oldForeColor = Me.ForeColor
+            oldBackColor = Me.BackColor
             Me.ForeColor = Drawing.Color.White
             Me.BackColor = Drawing.Color.Black
             Me.Invalidate()
@@ -45,13 +45,13 @@ Public Class SelectButton
         If Highlight Then
             ' Nothing for a Color is its default value, so only colors saved in OnGotFocus are
             ' restored.
-            If oldcolor <> Nothing Then
-                Me.ForeColor = oldcolor
-                oldcolor = Nothing
+            If oldForeColor <> Nothing Then
+                Me.ForeColor = oldForeColor
+                oldForeColor = Nothing
             End If
-            If oldcolor2 <> Nothing Then
-                Me.BackColor = oldcolor2
-                oldcolor2 = Nothing
+            If oldBackColor <> Nothing Then
+                Me.BackColor = oldBackColor
+                oldBackColor = Nothing
             End If
             Me.Invalidate()
         End If
