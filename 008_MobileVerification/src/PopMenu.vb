@@ -103,7 +103,7 @@ Public Class PopMenu
 
                 If mnu Is Me Then
                     Pad += CInt(g.MeasureString(mnu.Text, f).Width / 2)
-                    Return New Point(CInt(Pad), y)
+                    Return New Point(Pad, y)
                 End If
                 ' Example on PocketPC: an earlier "Keys" adds 4 * 12 = 48 to Pad 4.
                 Pad += mnu.Text.Length * spacer
