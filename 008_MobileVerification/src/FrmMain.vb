@@ -322,8 +322,7 @@ Public Class FrmMain
             StateReader = New StreamReader(Path.GetDirectoryName( _
                 System.Reflection.Assembly.GetExecutingAssembly().Location _
             ) & "\state.sav")
-            Dim str As String = StateReader.ReadLine
-            Dim st() As String = Split(str, vbTab)
+            Dim st() As String = Split(StateReader.ReadLine, vbTab)
             ' String.Compare gives a nonzero value when the strings differ, so any first field
             ' other than "TX" is rejected. The expected line is "TX", a tab, then the TXNID.
             If String.Compare(st(0), "TX") Then
