@@ -326,11 +326,11 @@ Public Class MForm
         ' 193 to 198 are the key codes of ApplicationKey1 to ApplicationKey6. The first toggles
         ' the keyboard and the rest raise HotKeyPressed with 1 to 5.
         Select Case Asc(e.KeyChar)
-            Case 193
+            Case HardwareKeys.ApplicationKey1
                 Me.IPEnabled = Not Me.IPEnabled
                 e.Handled = True
-            Case 194 To 198
-                RaiseEvent HotKeyPressed(Asc(e.KeyChar) - 193)
+            Case HardwareKeys.ApplicationKey2 To HardwareKeys.ApplicationKey6
+                RaiseEvent HotKeyPressed(Asc(e.KeyChar) - HardwareKeys.ApplicationKey1)
                 e.Handled = True
             Case Else
                 MyBase.OnKeyPress(e)
