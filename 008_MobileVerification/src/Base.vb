@@ -108,7 +108,7 @@ Public Module Base
         TranType = CInt(GetSetting("TType", 0))
         WKeys = CBool(GetSetting("WKeys", False))
         FTPHost = GetSetting("HostURL", String.Empty)
-        FTPPort = CInt(GetSetting("FTPPort", 21))
+        FTPPort = CInt(GetSetting("FTPPort", Ftp.INTERNET_DEFAULT_FTP_PORT))
         FTPUser = GetSetting("FTPUser", String.Empty)
         FTPPass = GetSetting("FTPPass", String.Empty)
         FTPIsP = CBool(GetSetting("FTPIsP", False))
