@@ -165,13 +165,13 @@ Public Class FrmIO
 
     Private Sub BtExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtExit.Click
         Select Case TranType
-            Case 1
+            Case FrmSettings.TranType.Ftp
                 If Fetch Then
                     GetFiles()
                 Else
                     PutFiles()
                 End If
-            Case 2
+            Case FrmSettings.TranType.S3
                 If (Fetch) Then
                     S3GetFiles()
                 Else
@@ -691,7 +691,7 @@ Public Class FrmIO
 
     Private Sub FrmIO_HotKeyPressed(ByVal key As Integer) Handles Me.HotKeyPressed
         ' Restore is reachable by hotkey only when sending, and not in FTP mode.
-        If Not (Fetch) AndAlso (TranType <> 1) Then
+        If Not (Fetch) AndAlso (TranType <> FrmSettings.TranType.Ftp) Then
             MuReload_Click(Me, EventArgs.Empty)
         End If
     End Sub

@@ -41,10 +41,10 @@ Public Class FrmSettings
         ' Index -1, meaning nothing selected, is saved as 0 (ActiveSync).
         If CmbTranType.SelectedIndex <> Base.TranType Then
             Select Case CmbTranType.SelectedIndex
-                Case 1
+                Case TranType.Ftp
                     Base.TranType = 1
                     SaveSetting("TType", 1)
-                Case 2
+                Case TranType.S3
                     Base.TranType = 2
                     SaveSetting("TType", 2)
                 Case Else
