@@ -98,7 +98,7 @@ Partial Public Class QBPurchaseOrder
         Text = "Getting Purchase Orders"
 
         Dim msgSetReq As Interop.QBFC10.IMsgSetRequest = sess.CreateMsgSetRequest(QBD.QBFileInfo(0).Country, _
-                                                                                  CType(QBD.QBFileInfo(0).XmlMajor, Short), CType(QBD.QBFileInfo(0).XmlMinor, Short))
+                                                                                  QBD.QBFileInfo(0).XmlMajor, QBD.QBFileInfo(0).XmlMinor)
         With msgSetReq.AppendPurchaseOrderQueryRq
             ' filter by date range
             With .ORTxnQuery.TxnFilter.ORDateRangeFilter.ModifiedDateRangeFilter
@@ -153,7 +153,7 @@ Partial Public Class QBPurchaseOrder
         Text = "Getting Purchase Orders"
 
         Dim msgSetReq As Interop.QBFC10.IMsgSetRequest = sess.CreateMsgSetRequest(QBD.QBFileInfo(0).Country, _
-                                                                                  CType(QBD.QBFileInfo(0).XmlMajor, Short), CType(QBD.QBFileInfo(0).XmlMinor, Short))
+                                                                                  QBD.QBFileInfo(0).XmlMajor, QBD.QBFileInfo(0).XmlMinor)
         With msgSetReq.AppendPurchaseOrderQueryRq
             ' filter by reference number range
             If Not String.IsNullOrEmpty(FromRefN) AndAlso Not String.IsNullOrEmpty(ToRefN) Then
@@ -218,7 +218,7 @@ Partial Public Class QBPurchaseOrder
         st = 0
         Dim tmpRefN As String = String.Empty
         Dim msgSetReq As Interop.QBFC10.IMsgSetRequest = sess.CreateMsgSetRequest(QBD.QBFileInfo(0).Country, _
-                                                                                  CType(QBD.QBFileInfo(0).XmlMajor, Short), CType(QBD.QBFileInfo(0).XmlMinor, Short))
+                                                                                  QBD.QBFileInfo(0).XmlMajor, QBD.QBFileInfo(0).XmlMinor)
         ' The loop ends once the inner For runs to the end and leaves st equal to Rows.Count.
         While st < QBD.Transaction.Rows.Count
             msgSetReq.ClearRequests()
@@ -360,7 +360,7 @@ Partial Public Class QBPurchaseOrder
             End Try
             If Not .ORPurchaseOrderLineRetList Is Nothing Then
                 Dim i As Integer
-                For i = 0 To CInt(.ORPurchaseOrderLineRetList.Count - 1)
+                For i = 0 To .ORPurchaseOrderLineRetList.Count - 1
                     ' Each entry holds either a plain line or a group, and the overload chosen
                     ' decides how it is counted.
                     If .ORPurchaseOrderLineRetList.GetAt(i).PurchaseOrderLineGroupRet Is Nothing Then
@@ -809,7 +809,7 @@ Partial Public Class QBPurchaseOrder
         Dim i As Integer = 0
         Dim pQty As Double
         Dim msgSetReq As Interop.QBFC10.IMsgSetRequest = sess.CreateMsgSetRequest(qbd.QBFileInfo(0).Country, _
-                                                                                  CType(qbd.QBFileInfo(0).XmlMajor, Short), CType(qbd.QBFileInfo(0).XmlMinor, Short))
+                                                                                  qbd.QBFileInfo(0).XmlMajor, qbd.QBFileInfo(0).XmlMinor)
 
         'Check to see that this item wasn't deleted, could have been deleted since start of verification
 
@@ -1002,7 +1002,7 @@ Partial Public Class QBPurchaseOrder
             Throw New ItemRecieptException(ItemRecieptException.IRExeceptionType.Vendor, "PO #" & Po & " Has No Vendor.")
         End If
         Dim msgSetReq As Interop.QBFC10.IMsgSetRequest = sess.CreateMsgSetRequest(qbd.QBFileInfo(0).Country, _
-                                                                                  CType(qbd.QBFileInfo(0).XmlMajor, Short), CType(qbd.QBFileInfo(0).XmlMinor, Short))
+                                                                                  qbd.QBFileInfo(0).XmlMajor, qbd.QBFileInfo(0).XmlMinor)
         Dim i As Integer
         Dim irl As ItemReceiptData.IRLineRow
 
@@ -1147,7 +1147,7 @@ Partial Public Class QBPurchaseOrder
         Dim lastid As String = ""
         Do
             msgSetReq = sess.CreateMsgSetRequest(qbd.QBFileInfo(0).Country, _
-                                                                CType(qbd.QBFileInfo(0).XmlMajor, Short), CType(qbd.QBFileInfo(0).XmlMinor, Short))
+                                                                qbd.QBFileInfo(0).XmlMajor, qbd.QBFileInfo(0).XmlMinor)
             With msgSetReq.AppendPurchaseOrderQueryRq
                 For st = 0 To Rows.Length - 1
                     ' Only consecutive duplicates are skipped, so Rows is expected grouped by
