@@ -995,7 +995,6 @@ Partial Public Class QBPurchaseOrder
     ''' is Nothing, and Vendor when neither a vendor ListID nor a name is known.
     ''' </summary>
     Private Sub SendItemReceipt(ByVal qbd As Verification.QBData, ByVal IRD As ItemReceiptData.IRLineDataTable, ByVal vendor As String, ByVal who As String, ByVal Po As String, ByVal txnid As String, ByRef errs As StringBuilder)
-        Dim tr As Verification.QBData.TransactionRow = Nothing
         If IRD Is Nothing Then
             Throw New ItemRecieptException(ItemRecieptException.IRExeceptionType.Create, "Could Not Create Item Receipt")
         ElseIf String.IsNullOrEmpty(m_lastvendor) AndAlso String.IsNullOrEmpty(vendor) Then
@@ -1003,7 +1002,6 @@ Partial Public Class QBPurchaseOrder
         End If
         Dim msgSetReq As Interop.QBFC10.IMsgSetRequest = sess.CreateMsgSetRequest(qbd.QBFileInfo(0).Country, _
                                                                                   qbd.QBFileInfo(0).XmlMajor, qbd.QBFileInfo(0).XmlMinor)
-        Dim i As Integer
         Dim irl As ItemReceiptData.IRLineRow
 
         Dim memo As String = "Created By " & ProgramName
