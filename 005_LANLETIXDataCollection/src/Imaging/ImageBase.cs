@@ -209,8 +209,8 @@ namespace LANLETIX.DataCollection.Imaging
                     // While capturing, the source rectangle is scaled by the preview-to-full
                     // ratio. With 640/212, about 3.02, a 640-pixel-wide view at 100% grabs about
                     // 212 source pixels.
-                    imageWidth /= (double)((double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width);
-                    imageHeight /= (double)((double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height);
+                    imageWidth /= (double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width;
+                    imageHeight /= (double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height;
                 }
 
                 // The frame buffer is cleared first so that any area outside the source image
@@ -231,8 +231,8 @@ namespace LANLETIX.DataCollection.Imaging
                     {
                         // The scrollbar values are in full-size coordinates, so they are scaled
                         // down to preview coordinates when capturing.
-                        hOffset /= (double)((double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width);
-                        vOffset /= (double)((double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height);
+                        hOffset /= (double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width;
+                        vOffset /= (double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height;
                     }
                     // The scrollbar value marks the centre of the view, so the source origin is
                     // that centre minus half the grabbed size. Near the edges the origin can be
@@ -367,8 +367,8 @@ namespace LANLETIX.DataCollection.Imaging
 
             if (EnableCapture)
             {
-                fWidth *= (double)((double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width);
-                fHeight *= (double)((double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height);
+                fWidth *= (double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width;
+                fHeight *= (double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height;
             }
 
             // The value-changed handlers force Zoom mode. Setting sizeMode to Zoom here and
@@ -1141,7 +1141,7 @@ namespace LANLETIX.DataCollection.Imaging
             set
             {
                 // borderwidth can't be larger than 1/3 the minimum dimension
-                int nMaxBorder = (int)(Math.Min(Width, Height) / 3);
+                int nMaxBorder = Math.Min(Width, Height) / 3;
                 if(value>nMaxBorder) 
                     value = (uint)nMaxBorder;
 

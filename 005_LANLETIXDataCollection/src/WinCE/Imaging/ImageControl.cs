@@ -339,8 +339,8 @@ namespace LANLETIX.DataCollection.WinCE.Imaging
 
 				if (oldSizeModeValue == SizeModeEnum.Zoom)
 				{
-					double ZoomHeight = (double)imageRect.Height / (double)ImgHeight;
-					double ZoomWidth = (double)imageRect.Width / (double)ImgWidth;
+					double ZoomHeight = (double)imageRect.Height / ImgHeight;
+					double ZoomWidth = (double)imageRect.Width / ImgWidth;
 
 					// The zoom is the smaller of the two axis ratios, so the whole image fits. For
 					// example a 200x150 area and a 640x480 image give 0.3125 both ways, so the
@@ -350,10 +350,10 @@ namespace LANLETIX.DataCollection.WinCE.Imaging
 
 				// The visible part of the image in image pixels, capped at the image size. For
 				// example a 200-pixel area at 50% zoom shows 400 image pixels.
-				Height = (double)imageRect.Height / ((double)fZoomValue / 100.0);
+				Height = (double)imageRect.Height / (fZoomValue / 100.0);
 				if (Height > ImgHeight) Height = ImgHeight;
 
-				Width = (double)imageRect.Width / ((double)fZoomValue / 100.0);
+				Width = (double)imageRect.Width / (fZoomValue / 100.0);
 				if (Width > ImgWidth) Width = ImgWidth;
 
 				if (scrollBars != ScrollBarsEnum.Auto || oldSizeModeValue == SizeModeEnum.Zoom) break;
