@@ -290,8 +290,7 @@ namespace LANLETIX.DataCollection.Imaging
             // gives 0, and pure red 0xFF0000 gives about 254. This is a single scale over the
             // packed integer, not a brightness or luminance of the color.
             val = val * 255.0 / 16777215.0;  		                                //The Image DLL MUST have a value in range[0,255]
-            int retval = (int)Math.Round(val, 0);
-            return retval;
+            return (int)Math.Round(val, 0);
         }
 
 
@@ -544,8 +543,7 @@ namespace LANLETIX.DataCollection.Imaging
                 throw new ImageException(ImgResult.imgErrorAlreadyCapturing);
             }
 
-            int color = this.SysColorToDolphin(bkgColor);
-            LastErrorCode = ImageDefs.imgClear(hDIB, color);
+            LastErrorCode = ImageDefs.imgClear(hDIB, this.SysColorToDolphin(bkgColor));
             Invalidate();
         }
 
@@ -778,8 +776,7 @@ namespace LANLETIX.DataCollection.Imaging
         /// </summary>
         public ImagerTypes GetImagerType()
         {
-            ImagerTypes result = ImageDefs.imgGetImagerType();
-            return result;
+            return ImageDefs.imgGetImagerType();
         }
 
         /// <summary>
@@ -788,8 +785,7 @@ namespace LANLETIX.DataCollection.Imaging
         /// <returns></returns>
         public int GetImageBitCount()
         {
-            int result = ImageDefs.imgBitCount(hDIB);
-            return result;
+            return ImageDefs.imgBitCount(hDIB);
         }
 
         /// <summary>
