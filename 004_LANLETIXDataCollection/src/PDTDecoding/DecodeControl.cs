@@ -453,13 +453,13 @@ namespace LANLETIX.DataCollection.PDTDecoding {
 
                 // Height and width are scaled by resolution, and width is rounded down to a
                 // multiple of 4; width 50 at resolution 1 becomes 48.
-                int length = imgDesc.height * imgDesc.resolution;
+                int height = imgDesc.height * imgDesc.resolution;
                 int width = imgDesc.width * imgDesc.resolution;
                 width = (width / 4) * 4;
                 if (base.bIqData != null) {
                     base.bIqData = null;
                 }
-                base.bIqData = new byte[width * length];
+                base.bIqData = new byte[width * height];
                 m_IQImageLength = 0;
                 this.m_bScanInProcess = true;
 
