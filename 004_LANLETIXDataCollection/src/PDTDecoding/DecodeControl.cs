@@ -188,8 +188,7 @@ namespace LANLETIX.DataCollection.PDTDecoding {
             // A cancelled asynchronous scan raises no event; every other result, including
             // no-decode, reaches subscribers with rResult set.
             if ((result != Result.RESULT_ERR_CANCEL) && (DecodeEvent != null)) {
-                DecodeEventArgs e = new DecodeEventArgs(this.pDecodeMsg);
-                this.RaiseDecodeEvent(e);
+                this.RaiseDecodeEvent(new DecodeEventArgs(this.pDecodeMsg));
             }
             if (this.AutoLEDs) {
                 PDTDevice.UtilMethods.SetLedStatus(PDTDevice.UtilMethods.LedSelect.DecodeSide, PDTDevice.UtilMethods.LedFlags.LEDOFF);
@@ -406,9 +405,8 @@ namespace LANLETIX.DataCollection.PDTDecoding {
                     PDTDevice.UtilMethods.SetLedStatus(PDTDevice.UtilMethods.LedSelect.DecodeSide, PDTDevice.UtilMethods.LedFlags.GREEN);
                 }
                 Result resultType = Result.RESULT_ERR_NOTCONNECTED;
-                IntPtr hImageThread = IntPtr.Zero;
                 // The image-thread handle passed here is always zero.
-                resultType = DecodeDefs.decInitAsyncDecode(hImageThread);
+                resultType = DecodeDefs.decInitAsyncDecode(IntPtr.Zero);
                 if (resultType == Result.RESULT_SUCCESS) {
                     resultType = DecodeDefs.decAsyncDecode(ScanTimeout, decodeWin.Hwnd);
                 }
