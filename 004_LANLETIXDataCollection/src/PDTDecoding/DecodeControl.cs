@@ -188,8 +188,7 @@ namespace LANLETIX.DataCollection.PDTDecoding {
             // A cancelled asynchronous scan raises no event; every other result, including
             // no-decode, reaches subscribers with rResult set.
             if ((result != Result.RESULT_ERR_CANCEL) && (DecodeEvent != null)) {
-                DecodeEventArgs e = new DecodeEventArgs(this.pDecodeMsg);
-                this.RaiseDecodeEvent(e);
+                this.RaiseDecodeEvent(new DecodeEventArgs(this.pDecodeMsg));
             }
             if (this.AutoLEDs) {
                 PDTDevice.UtilMethods.SetLedStatus(PDTDevice.UtilMethods.LedSelect.DecodeSide, PDTDevice.UtilMethods.LedFlags.LEDOFF);
@@ -406,9 +405,8 @@ namespace LANLETIX.DataCollection.PDTDecoding {
                     PDTDevice.UtilMethods.SetLedStatus(PDTDevice.UtilMethods.LedSelect.DecodeSide, PDTDevice.UtilMethods.LedFlags.GREEN);
                 }
                 Result resultType = Result.RESULT_ERR_NOTCONNECTED;
-                IntPtr hImageThread = IntPtr.Zero;
                 // The image-thread handle passed here is always zero.
-                resultType = DecodeDefs.decInitAsyncDecode(hImageThread);
+                resultType = DecodeDefs.decInitAsyncDecode(IntPtr.Zero);
                 if (resultType == Result.RESULT_SUCCESS) {
                     resultType = DecodeDefs.decAsyncDecode(ScanTimeout, decodeWin.Hwnd);
                 }
@@ -453,13 +451,13 @@ namespace LANLETIX.DataCollection.PDTDecoding {
 
                 // Height and width are scaled by resolution, and width is rounded down to a
                 // multiple of 4; width 50 at resolution 1 becomes 48.
-                int length = imgDesc.height * imgDesc.resolution;
+                int height = imgDesc.height * imgDesc.resolution;
                 int width = imgDesc.width * imgDesc.resolution;
                 width = (width / 4) * 4;
                 if (base.bIqData != null) {
                     base.bIqData = null;
                 }
-                base.bIqData = new byte[width * length];
+                base.bIqData = new byte[width * height];
                 m_IQImageLength = 0;
                 this.m_bScanInProcess = true;
 

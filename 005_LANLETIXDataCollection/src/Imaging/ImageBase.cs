@@ -209,8 +209,8 @@ namespace LANLETIX.DataCollection.Imaging
                     // While capturing, the source rectangle is scaled by the preview-to-full
                     // ratio. With 640/212, about 3.02, a 640-pixel-wide view at 100% grabs about
                     // 212 source pixels.
-                    imageWidth /= (double)((double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width);
-                    imageHeight /= (double)((double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height);
+                    imageWidth /= (double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width;
+                    imageHeight /= (double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height;
                 }
 
                 // The frame buffer is cleared first so that any area outside the source image
@@ -231,8 +231,8 @@ namespace LANLETIX.DataCollection.Imaging
                     {
                         // The scrollbar values are in full-size coordinates, so they are scaled
                         // down to preview coordinates when capturing.
-                        hOffset /= (double)((double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width);
-                        vOffset /= (double)((double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height);
+                        hOffset /= (double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width;
+                        vOffset /= (double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height;
                     }
                     // The scrollbar value marks the centre of the view, so the source origin is
                     // that centre minus half the grabbed size. Near the edges the origin can be
@@ -290,8 +290,7 @@ namespace LANLETIX.DataCollection.Imaging
             // gives 0, and pure red 0xFF0000 gives about 254. This is a single scale over the
             // packed integer, not a brightness or luminance of the color.
             val = val * 255.0 / 16777215.0;  		                                //The Image DLL MUST have a value in range[0,255]
-            int retval = (int)Math.Round(val, 0);
-            return retval;
+            return (int)Math.Round(val, 0);
         }
 
 
@@ -367,8 +366,8 @@ namespace LANLETIX.DataCollection.Imaging
 
             if (EnableCapture)
             {
-                fWidth *= (double)((double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width);
-                fHeight *= (double)((double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height);
+                fWidth *= (double)CaptureImageFullSize.Width/(double)CaptureImagePreviewSize.Width;
+                fHeight *= (double)CaptureImageFullSize.Height/(double)CaptureImagePreviewSize.Height;
             }
 
             // The value-changed handlers force Zoom mode. Setting sizeMode to Zoom here and
@@ -544,8 +543,7 @@ namespace LANLETIX.DataCollection.Imaging
                 throw new ImageException(ImgResult.imgErrorAlreadyCapturing);
             }
 
-            int color = this.SysColorToDolphin(bkgColor);
-            LastErrorCode = ImageDefs.imgClear(hDIB, color);
+            LastErrorCode = ImageDefs.imgClear(hDIB, this.SysColorToDolphin(bkgColor));
             Invalidate();
         }
 
@@ -778,8 +776,7 @@ namespace LANLETIX.DataCollection.Imaging
         /// </summary>
         public ImagerTypes GetImagerType()
         {
-            ImagerTypes result = ImageDefs.imgGetImagerType();
-            return result;
+            return ImageDefs.imgGetImagerType();
         }
 
         /// <summary>
@@ -788,8 +785,7 @@ namespace LANLETIX.DataCollection.Imaging
         /// <returns></returns>
         public int GetImageBitCount()
         {
-            int result = ImageDefs.imgBitCount(hDIB);
-            return result;
+            return ImageDefs.imgBitCount(hDIB);
         }
 
         /// <summary>
@@ -1141,7 +1137,7 @@ namespace LANLETIX.DataCollection.Imaging
             set
             {
                 // borderwidth can't be larger than 1/3 the minimum dimension
-                int nMaxBorder = (int)(Math.Min(Width, Height) / 3);
+                int nMaxBorder = Math.Min(Width, Height) / 3;
                 if(value>nMaxBorder) 
                     value = (uint)nMaxBorder;
 
