@@ -273,10 +273,10 @@ Public Class QBSalesOrder
                 Show()
                 Me.Text = "Clearing Up Errors"
                 For i = QBD.Transaction.Rows.Count - 1 To 0 Step -1
-                    CType(QBD.Transaction(i), DataRow).Delete()
+                    QBD.Transaction(i).Delete()
                 Next
                 For i = QBD.TxnLine.Rows.Count - 1 To 0 Step -1
-                    CType(QBD.TxnLine(i), DataRow).Delete()
+                    QBD.TxnLine(i).Delete()
                 Next
 
                 Exit Sub
@@ -691,7 +691,7 @@ Public Class QBSalesOrder
                     Try
                         SendInvoice(QBD, MakeInvoice(QBD, uds, o, i - 1), GetCustomer(uds(o)), lw, uds(o).RefN, uds(o).TxnID, ARAccount, Errors)
                         For j = o To i - 1
-                            CType(uds(j), System.Data.DataRow).Delete()
+                            uds(j).Delete()
                         Next
                     Catch ex As InvoiceException
                         Errors.Append(ex.Message)
@@ -706,7 +706,7 @@ Public Class QBSalesOrder
             Try
                 SendInvoice(QBD, MakeInvoice(QBD, uds, o, i - 1), GetCustomer(uds(o)), lw, uds(o).RefN, uds(o).TxnID, ARAccount, Errors)
                 For j = o To i - 1
-                    CType(uds(j), System.Data.DataRow).Delete()
+                    uds(j).Delete()
                 Next
             Catch ex As InvoiceException
                 Errors.Append(ex.Message)
@@ -756,7 +756,7 @@ Public Class QBSalesOrder
                     With ol.SalesOrderLineGroupRet
                         For s = 0 To .SalesOrderLineRetList.Count - 1
                             Try : m = .Quantity.GetValue : Catch ex As Exception : m = 1 : End Try
-                            GetLine(IRD, rows(st).TxnID, .SalesOrderLineRetList.GetAt(s), qbd.DiscountItems, .ItemGroupRef.FullName.GetValue, If(CBool(GetProgKeyStr("Group", False, "ItemFilters")), CDbl(m), 0))
+                            GetLine(IRD, rows(st).TxnID, .SalesOrderLineRetList.GetAt(s), qbd.DiscountItems, .ItemGroupRef.FullName.GetValue, If(CBool(GetProgKeyStr("Group", False, "ItemFilters")), m, 0))
                         Next
                     End With
                 End If
@@ -954,7 +954,7 @@ Public Class QBSalesOrder
             allValid = True
             Dim ilArray() As InvoiceData.ILineRow = CType(IRD.Select("TxnLineID = ''", "Order"), InvoiceData.ILineRow())
             For i As Integer = 0 To ilArray.Length - 1
-                il = CType(ilArray(i), InvoiceData.ILineRow)
+                il = ilArray(i)
                 If il.TxnLineID = "" Then
                     If allValid Then
                         allValid = False
