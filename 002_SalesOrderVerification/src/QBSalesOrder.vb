@@ -388,7 +388,7 @@ Public Class QBSalesOrder
                     If it <> "" Then .Name = it
                     .Type = iut
                     If iut = "Non-Scannable" Then
-                        .Status = 6
+                        .Status = StatusType.Fix
                         .LineQty = 0
                         .PrevQty = 0
                         .ScanQty = 0
@@ -517,7 +517,7 @@ Public Class QBSalesOrder
                 If it <> "" Then .Name = it
                 .Type = iut
                 If iut = "Non-Scannable" Then
-                    .Status = 6
+                    .Status = StatusType.Fix
                     .LineQty = 0
                     .PrevQty = 0
                     .ScanQty = 0
@@ -668,7 +668,7 @@ Public Class QBSalesOrder
 #Region "Create Txn"
     Public Overrides ReadOnly Property TxnPopupType() As String
         Get
-            Return CStr(17)
+            Return CStr(ENTxnDisplayModTxnType.tdmttSalesOrder)
         End Get
     End Property
     Public Overrides Function IsCreateNewTxn(ByVal major As Byte, ByVal minor As Byte) As Boolean
