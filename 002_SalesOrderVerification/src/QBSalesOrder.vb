@@ -683,14 +683,14 @@ Public Class QBSalesOrder
         Dim uds() As UpdateRow = CType(QBD.Update.Select("Selected = true", "Who, TxnID, _Item"), QBData.UpdateRow())
         If uds.Length > 0 Then
             Dim i, j As Integer
-            Dim o As Integer = 0
-            Dim lw As String = GetWho(uds(o))
-            Dim vt As String = uds(o).TxnID
+            Dim st As Integer = 0
+            Dim curWho As String = GetWho(uds(st))
+            Dim curTxnID As String = uds(st).TxnID
             For i = 1 To uds.Length - 1
-                If (lw <> GetWho(uds(i))) Or (vt <> uds(i).TxnID) Then
+                If (curWho <> GetWho(uds(i))) Or (curTxnID <> uds(i).TxnID) Then
                     Try
-                        SendInvoice(QBD, MakeInvoice(QBD, uds, o, i - 1), GetCustomer(uds(o)), lw, uds(o).RefN, uds(o).TxnID, ARAccount, Errors)
-                        For j = o To i - 1
+                        SendInvoice(QBD, MakeInvoice(QBD, uds, st, i - 1), GetCustomer(uds(st)), curWho, uds(st).RefN, uds(st).TxnID, ARAccount, Errors)
+                        For j = st To i - 1
                             uds(j).Delete()
                         Next
                     Catch ex As InvoiceException
@@ -698,14 +698,14 @@ Public Class QBSalesOrder
                         Errors.Append(vbCrLf)
                     End Try
 
-                    o = i
-                    lw = GetWho(uds(o))
-                    vt = uds(o).TxnID
+                    st = i
+                    curWho = GetWho(uds(st))
+                    curTxnID = uds(st).TxnID
                 End If
             Next
             Try
-                SendInvoice(QBD, MakeInvoice(QBD, uds, o, i - 1), GetCustomer(uds(o)), lw, uds(o).RefN, uds(o).TxnID, ARAccount, Errors)
-                For j = o To i - 1
+                SendInvoice(QBD, MakeInvoice(QBD, uds, st, i - 1), GetCustomer(uds(st)), curWho, uds(st).RefN, uds(st).TxnID, ARAccount, Errors)
+                For j = st To i - 1
                     uds(j).Delete()
                 Next
             Catch ex As InvoiceException
