@@ -369,7 +369,7 @@ Public Class QBInvoice
         ' The setting text is converted to Boolean, so it must read True or False. When it is
         ' True, the group becomes one row of type Group. Otherwise, each component line is handled
         ' on its own by the other GetLine.
-        If CStr(GetProgKeyStr("Group", False, "ItemFilters")) Then  'we are excluding groups
+        If GetProgKeyStr("Group", False, "ItemFilters") Then  'we are excluding groups
             Dim tr As QBData.TxnLineRow = Nothing
             Dim name As String = String.Empty
             Dim ItemType As String = String.Empty
@@ -476,11 +476,11 @@ Public Class QBInvoice
                 Try
                     ' The location and barcode custom field names come from the CustomFields
                     ' settings and are empty by default.
-                    tr.Location = Me.GetItemCustomField(l.DataExtRetList, QBD, name, CStr(GetProgKeyStr("Location", "", "CustomFields")), name)
+                    tr.Location = Me.GetItemCustomField(l.DataExtRetList, QBD, name, GetProgKeyStr("Location", "", "CustomFields"), name)
                 Catch ex As Exception
                 End Try
                 Try
-                    tr.Barcode = Me.GetItemCustomField(l.DataExtRetList, QBD, name, CStr(GetProgKeyStr("Barcode", "", "CustomFields")), name)
+                    tr.Barcode = Me.GetItemCustomField(l.DataExtRetList, QBD, name, GetProgKeyStr("Barcode", "", "CustomFields"), name)
                 Catch ex As Exception
                 End Try
                 Try
@@ -616,11 +616,11 @@ Public Class QBInvoice
                 tr.Description = l.Desc.GetValue
             End If
             Try
-                tr.Location = Me.GetItemCustomField(l.DataExtRetList, QBD, name, CStr(GetProgKeyStr("Location", "", "CustomFields")), name)
+                tr.Location = Me.GetItemCustomField(l.DataExtRetList, QBD, name, GetProgKeyStr("Location", "", "CustomFields"), name)
             Catch ex As Exception
             End Try
             Try
-                tr.Barcode = Me.GetItemCustomField(l.DataExtRetList, QBD, name, CStr(GetProgKeyStr("Barcode", "", "CustomFields")), name)
+                tr.Barcode = Me.GetItemCustomField(l.DataExtRetList, QBD, name, GetProgKeyStr("Barcode", "", "CustomFields"), name)
             Catch ex As Exception
             End Try
             Try
