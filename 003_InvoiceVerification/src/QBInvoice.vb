@@ -445,7 +445,7 @@ Public Class QBInvoice
                 If ItemType = "Non-Scannable" Then  'this means group is not in group only mode
                     ' Non-Scannable rows get status 6 and zero quantities, so nothing is scanned
                     ' or counted for them.
-                    tr.Status = 6
+                    tr.Status = StatusType.Fix
                     tr.LineQty = 0
                     tr.PrevQty = 0
                     tr.ScanQty = 0
@@ -587,7 +587,7 @@ Public Class QBInvoice
             End If
             tr.Type = ItemType
             If ItemType = "Non-Scannable" Then  'this means group is not in group only mode
-                tr.Status = 6
+                tr.Status = StatusType.Fix
                 tr.LineQty = 0
                 tr.PrevQty = 0
                 tr.ScanQty = 0
