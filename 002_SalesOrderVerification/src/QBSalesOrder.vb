@@ -273,10 +273,10 @@ Public Class QBSalesOrder
                 Show()
                 Me.Text = "Clearing Up Errors"
                 For i = QBD.Transaction.Rows.Count - 1 To 0 Step -1
-                    CType(QBD.Transaction(i), DataRow).Delete()
+                    QBD.Transaction(i).Delete()
                 Next
                 For i = QBD.TxnLine.Rows.Count - 1 To 0 Step -1
-                    CType(QBD.TxnLine(i), DataRow).Delete()
+                    QBD.TxnLine(i).Delete()
                 Next
 
                 Exit Sub
@@ -388,7 +388,7 @@ Public Class QBSalesOrder
                     If it <> "" Then .Name = it
                     .Type = iut
                     If iut = "Non-Scannable" Then
-                        .Status = 6
+                        .Status = StatusType.Fix
                         .LineQty = 0
                         .PrevQty = 0
                         .ScanQty = 0
@@ -517,7 +517,7 @@ Public Class QBSalesOrder
                 If it <> "" Then .Name = it
                 .Type = iut
                 If iut = "Non-Scannable" Then
-                    .Status = 6
+                    .Status = StatusType.Fix
                     .LineQty = 0
                     .PrevQty = 0
                     .ScanQty = 0
@@ -668,7 +668,7 @@ Public Class QBSalesOrder
 #Region "Create Txn"
     Public Overrides ReadOnly Property TxnPopupType() As String
         Get
-            Return CStr(17)
+            Return CStr(ENTxnDisplayModTxnType.tdmttSalesOrder)
         End Get
     End Property
     Public Overrides Function IsCreateNewTxn(ByVal major As Byte, ByVal minor As Byte) As Boolean
@@ -683,30 +683,30 @@ Public Class QBSalesOrder
         Dim uds() As UpdateRow = CType(QBD.Update.Select("Selected = true", "Who, TxnID, _Item"), QBData.UpdateRow())
         If uds.Length > 0 Then
             Dim i, j As Integer
-            Dim o As Integer = 0
-            Dim lw As String = GetWho(uds(o))
-            Dim vt As String = uds(o).TxnID
+            Dim st As Integer = 0
+            Dim curWho As String = GetWho(uds(st))
+            Dim curTxnID As String = uds(st).TxnID
             For i = 1 To uds.Length - 1
-                If (lw <> GetWho(uds(i))) Or (vt <> uds(i).TxnID) Then
+                If (curWho <> GetWho(uds(i))) Or (curTxnID <> uds(i).TxnID) Then
                     Try
-                        SendInvoice(QBD, MakeInvoice(QBD, uds, o, i - 1), GetCustomer(uds(o)), lw, uds(o).RefN, uds(o).TxnID, ARAccount, Errors)
-                        For j = o To i - 1
-                            CType(uds(j), System.Data.DataRow).Delete()
+                        SendInvoice(QBD, MakeInvoice(QBD, uds, st, i - 1), GetCustomer(uds(st)), curWho, uds(st).RefN, uds(st).TxnID, ARAccount, Errors)
+                        For j = st To i - 1
+                            uds(j).Delete()
                         Next
                     Catch ex As InvoiceException
                         Errors.Append(ex.Message)
                         Errors.Append(vbCrLf)
                     End Try
 
-                    o = i
-                    lw = GetWho(uds(o))
-                    vt = uds(o).TxnID
+                    st = i
+                    curWho = GetWho(uds(st))
+                    curTxnID = uds(st).TxnID
                 End If
             Next
             Try
-                SendInvoice(QBD, MakeInvoice(QBD, uds, o, i - 1), GetCustomer(uds(o)), lw, uds(o).RefN, uds(o).TxnID, ARAccount, Errors)
-                For j = o To i - 1
-                    CType(uds(j), System.Data.DataRow).Delete()
+                SendInvoice(QBD, MakeInvoice(QBD, uds, st, i - 1), GetCustomer(uds(st)), curWho, uds(st).RefN, uds(st).TxnID, ARAccount, Errors)
+                For j = st To i - 1
+                    uds(j).Delete()
                 Next
             Catch ex As InvoiceException
                 Errors.Append(ex.Message)
@@ -756,7 +756,7 @@ Public Class QBSalesOrder
                     With ol.SalesOrderLineGroupRet
                         For s = 0 To .SalesOrderLineRetList.Count - 1
                             Try : m = .Quantity.GetValue : Catch ex As Exception : m = 1 : End Try
-                            GetLine(IRD, rows(st).TxnID, .SalesOrderLineRetList.GetAt(s), qbd.DiscountItems, .ItemGroupRef.FullName.GetValue, If(CBool(GetProgKeyStr("Group", False, "ItemFilters")), CDbl(m), 0))
+                            GetLine(IRD, rows(st).TxnID, .SalesOrderLineRetList.GetAt(s), qbd.DiscountItems, .ItemGroupRef.FullName.GetValue, If(CBool(GetProgKeyStr("Group", False, "ItemFilters")), m, 0))
                         Next
                     End With
                 End If
@@ -954,7 +954,7 @@ Public Class QBSalesOrder
             allValid = True
             Dim ilArray() As InvoiceData.ILineRow = CType(IRD.Select("TxnLineID = ''", "Order"), InvoiceData.ILineRow())
             For i As Integer = 0 To ilArray.Length - 1
-                il = CType(ilArray(i), InvoiceData.ILineRow)
+                il = ilArray(i)
                 If il.TxnLineID = "" Then
                     If allValid Then
                         allValid = False
