@@ -1206,7 +1206,7 @@ Partial Public Class QBPurchaseOrder
 
     Public Overrides ReadOnly Property TxnPopupType() As String
         Get
-            Return CType(15, String)
+            Return CType(Interop.QBFC10.ENTxnDisplayModTxnType.tdmttPurchaseOrder, String)
         End Get
     End Property
 
