@@ -423,14 +423,14 @@ Partial Public Class ScanData
                 ' the filter expression.
                 items = CType(Me.Select("NAME = '" + r.NAME.Replace("'", "''") + "'"), DETAILRow())
                 If items.Length > 0 Then
-                    For i = 0 To CType(items.Length - 1, Integer)
+                    For i = 0 To items.Length - 1
                         aqty -= items(i).AddScan(aqty, r.UCNV)
                         If aqty = 0 Then Exit For
                     Next
                     ' Any remainder goes to the first row whose unit conversion matches the totals
                     ' row. When no row matches, the remainder is not recorded.
                     If aqty > 0 Then
-                        For i = 0 To CType(items.Length - 1, Integer)
+                        For i = 0 To items.Length - 1
                             If r.UCNV = items(i).UCNV Then
                                 items(i).CNT += aqty
                                 Exit For
@@ -522,12 +522,12 @@ Partial Public Class ScanData
             If String.IsNullOrEmpty(site) Then  'Remove From All Strategy
                 items = CType(Me.Select("NAME = '" + r.NAME.Replace("'", "''") + "'"), DETAILRow())
                 If items.Length > 0 Then
-                    For i = 0 To CType(items.Length - 1, Integer)
+                    For i = 0 To items.Length - 1
                         aqty -= items(i).RemoveScan(aqty, r.UCNV)
                         If aqty = 0 Then Exit For
                     Next
                     If aqty > 0 Then
-                        For i = 0 To CType(items.Length - 1, Integer)
+                        For i = 0 To items.Length - 1
                             If r.UCNV = items(i).UCNV Then
                                 items(i).CNT -= aqty
                                 Exit For
