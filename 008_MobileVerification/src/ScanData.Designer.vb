@@ -133,8 +133,7 @@ Partial Public Class ScanData
         End Sub
         
         Private Sub DeleteUnmarked() 'mark
-            Dim rows() As DataRow = Me.Select("ONT = FALSE")
-            For Each row As DataRow In rows
+            For Each row As DataRow In Me.Select("ONT = FALSE")
                 row.Delete() 'mark
             Next
         End Sub
