@@ -111,13 +111,13 @@ Partial Public Class ScanData
                     Catch
                         docnv = 1
                     End Try
-                    Dim doloc As String
+                    Dim doshrt As String
                     Try
                         ' The short name is always recomputed from column 1 on load rather than
                         ' read from the file.
-                        doloc = GetSName(st(1))
+                        doshrt = GetSName(st(1))
                     Catch
-                        doloc = String.Empty
+                        doshrt = String.Empty
                     End Try
                     Dim doqty As Integer
                     Try
@@ -138,7 +138,7 @@ Partial Public Class ScanData
                     If dolot Then doser = False
                     ' The column indices here must match the write order in DETAILRow.Save: 7 SER,
                     ' 8 LOT, 9 UNT, 10 SITE, 11 UCNV, 12 SQTY, 13 BIN.
-                    name = CType(Table.DataSet, ScanData).DETAIL.AddDETAILRow(st(1), st(2), st(3), st(4), CDec(st(5)), CDec(st(6)), doser, dolot, dounit, sitename, doloc, docnv, doqty, binname).NAME
+                    name = CType(Table.DataSet, ScanData).DETAIL.AddDETAILRow(st(1), st(2), st(3), st(4), CDec(st(5)), CDec(st(6)), doser, dolot, dounit, sitename, doshrt, docnv, doqty, binname).NAME
                 Case "LI"
                     ' An LI record before any DT record gets an empty name.
                     CType(Table.DataSet, ScanData).LINES.AddLINESRow(name, st(1), CDec(st(2)), sitename, binname)
