@@ -145,14 +145,14 @@ Public Class FrmDetail
 
         End Select
     End Sub
-    Dim i As Boolean
+    Dim m_gridSelecting As Boolean
     Private Sub DGLI_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGLI.Click, DGLI.CurrentCellChanged
         ' SetSel sets CurrentRowIndex, which raises CurrentCellChanged again. This flag stops that
         ' re-entry.
-        If i Then Exit Sub
-        i = True
+        If m_gridSelecting Then Exit Sub
+        m_gridSelecting = True
         SetSel(DGLI.CurrentRowIndex)
-        i = False
+        m_gridSelecting = False
     End Sub
     Private Sub DGLI_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGLI.Resize
         Try
@@ -201,7 +201,7 @@ Public Class FrmDetail
     Private Sub TxtValue_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtValue.TextChanged
         ' SetSel below may replace the typed text with the stored value, for example when the
         ' typed text has spaces around it. This flag stops that change from re-entering.
-        If j Then Exit Sub
+        If m_textSelecting Then Exit Sub
         If TxtValue.Text.Trim.Length = 0 Then
             MuAdd.Enabled = False
             MuRemove.Enabled = False
@@ -209,9 +209,9 @@ Public Class FrmDetail
         Else
             Try
                 Dim row As Integer = BS.Find("VALUE", TxtValue.Text.Trim)
-                j = True
+                m_textSelecting = True
                 SetSel(row)
-                j = False
+                m_textSelecting = False
                 If row < 0 Then
                     ' A new value can be added while the total is under the expected count or the
                     ' item auto-prompts, and never in None mode.
@@ -447,7 +447,7 @@ Public Class FrmDetail
             End If
         End Set
     End Property
-    Private j As Boolean
+    Private m_textSelecting As Boolean
     Private Sub ir_CntChanged() Handles ir.CntChanged
         Label6.Text = CStr(ir.CNT)
     End Sub
