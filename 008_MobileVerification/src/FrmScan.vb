@@ -751,14 +751,14 @@ Public Class FrmScan
 
 #Region " Navigation "
 
-    Private z As ZonesType
+    Private zone As ZonesType
 
     ''' <summary>
-    ''' Tab cycles from the grid to the quantity box, then Done, then back to the grid. z is set by
-    ''' the GotFocus handlers below.
+    ''' Tab cycles from the grid to the quantity box, then Done, then back to the grid. zone is set
+    ''' by the GotFocus handlers below.
     ''' </summary>
     Private Sub FrmScan_TabPress() Handles Me.TabPress
-        Select Case z
+        Select Case zone
             Case ZonesType.Grid
                 With NumTxtQty
                     .Focus()
@@ -771,16 +771,16 @@ Public Class FrmScan
     End Sub
 
     Private Sub ZoneQty_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumTxtQty.GotFocus, BtClear.GotFocus, BtAdd.GotFocus
-        z = ZonesType.Qty
+        zone = ZonesType.Qty
     End Sub
 
     Private Sub ZoneBt_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtDone.GotFocus, BtCancel.GotFocus
-        z = ZonesType.Bt
+        zone = ZonesType.Bt
     End Sub
 
 
     Private Sub ZoneGrid_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGDetail.GotFocus
-        z = ZonesType.Grid
+        zone = ZonesType.Grid
     End Sub
 
     Private Sub DGDetail_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGDetail.Resize

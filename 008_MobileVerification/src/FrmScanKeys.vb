@@ -225,7 +225,7 @@ Public Class FrmScanKeys
     ''' <summary>
     ''' Records the last focused zone so that TabPress knows where to go next.
     ''' </summary>
-    Dim z As ZonesType
+    Dim zone As ZonesType
     Private m_scroll As Boolean
     Protected Overrides Sub CleanUp()
         MyBase.CleanUp()
@@ -615,7 +615,7 @@ Public Class FrmScanKeys
     ''' back to the grid.
     ''' </summary>
     Private Sub FrmScanKeys_TabPress() Handles Me.TabPress
-        Select Case z
+        Select Case zone
             Case ZonesType.Grid
                 NumTxtQty.Focus()
             Case ZonesType.Keys
@@ -631,16 +631,16 @@ Public Class FrmScanKeys
     Bt1.GotFocus, Bt2.GotFocus, Bt3.GotFocus, Bt4.GotFocus, Bt5.GotFocus, Bt6.GotFocus, Bt7.GotFocus, _
     Bt9.GotFocus, Bt8.GotFocus, _
     Bt0.GotFocus, BtBack.GotFocus
-        z = ZonesType.Keys
+        zone = ZonesType.Keys
     End Sub
 
     Private Sub ZoneQty_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtClear.GotFocus, _
     BtAdd.GotFocus, BtCancel.GotFocus, BtDone.GotFocus
-        z = ZonesType.Qty
+        zone = ZonesType.Qty
     End Sub
 
     Private Sub ZoneGrid_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGDetail.GotFocus
-        z = ZonesType.Grid
+        zone = ZonesType.Grid
     End Sub
 
     Private Sub DGDetail_Resize(ByVal sender As Object, ByVal e As System.EventArgs) _
