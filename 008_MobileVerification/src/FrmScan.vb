@@ -233,13 +233,13 @@ Public Class FrmScan
         Dim LineCounter As Integer = 1
         Dim ln As String
         Dim cols() As String
-        Dim t As Boolean
+        Dim readNext As Boolean
         Try
             ln = Base.StateReader.ReadLine()
-            t = True
+            readNext = True
             Do While Not ln Is Nothing
                 LineCounter += 1
-                t = True
+                readNext = True
                 cols = Split(ln, vbTab)
                 ' Each record is tab-separated, and the column order must match what StateAdd and
                 ' StateClearRow write.
@@ -277,7 +277,7 @@ Public Class FrmScan
                             ln = Base.StateReader.ReadLine()
                             cols = Split(ln, vbTab)
                         Loop
-                        t = False
+                        readNext = False
                         LineCounter -= 1
                     Case "DR"
                         '0,     1,     2,   3,    4,   5
@@ -308,7 +308,7 @@ Public Class FrmScan
                             ln = Base.StateReader.ReadLine()
                             cols = Split(ln, vbTab)
                         Loop
-                        t = False
+                        readNext = False
                         LineCounter -= 1
                     ' SA and SR are only valid directly after DA or DR, where the inner loops
                     ' consume them.
@@ -352,7 +352,7 @@ Public Class FrmScan
                     Case Else
                         Throw New Exception("Unrecognized State Transaction Type: " & cols(0))
                 End Select
-                If t Then ln = Base.StateReader.ReadLine()
+                If readNext Then ln = Base.StateReader.ReadLine()
             Loop
         Catch Ex As Exception
             MsgBox("Error loading state:" & vbNewLine & vbNewLine & Ex.Message & vbNewLine & vbNewLine & "On line " & CStr(LineCounter), , "Error loading state")
