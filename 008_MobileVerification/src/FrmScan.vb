@@ -798,7 +798,7 @@ Public Class FrmScan
         End If
     End Sub
 
-    Private Sub UDQty_MouseUp(ByVal sender As Object)
+    Private Sub UDQty_MoveUp(ByVal sender As Object)
         If BtAdd.Enabled Then
             BtAdd.Focus()
         End If
@@ -818,7 +818,7 @@ Public Class FrmScan
     End Sub
 
 
-    Private Sub BtClear_MouseDown(ByVal sender As Object) Handles BtClear.MoveRight, BtClear.MoveDown
+    Private Sub BtClear_MoveDown(ByVal sender As Object) Handles BtClear.MoveRight, BtClear.MoveDown
         If BtAdd.Enabled Then
             BtAdd.Focus()
         Else

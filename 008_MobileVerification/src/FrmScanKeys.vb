@@ -663,7 +663,7 @@ Public Class FrmScanKeys
         End If
     End Sub
 
-    Private Sub UDQty_MouseUp(ByVal sender As Object)
+    Private Sub UDQty_MoveUp(ByVal sender As Object)
         BtDone.Focus()
 
     End Sub
@@ -682,7 +682,7 @@ Public Class FrmScanKeys
         NumTxtQty.Focus()
     End Sub
 
-    Private Sub BtClear_MouseDown(ByVal sender As Object) Handles BtClear.MoveDown, BtClear.MoveRight
+    Private Sub BtClear_MoveDown(ByVal sender As Object) Handles BtClear.MoveDown, BtClear.MoveRight
         BtCancel.Focus()
 
     End Sub
