@@ -3,12 +3,12 @@ Imports System.Xml
 
 Public Class FileXmlDocument
 
-  Private d As IDictionary(Of String, String)
+  Private m_files As IDictionary(Of String, String)
   Public Delegate Sub CountUpdate(ByVal at As Integer, ByVal count As Integer)
   Public Delegate Sub FileAction(ByVal name As String, ByVal data As String)
 
   Public Sub New()
-    d = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+    m_files = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
   End Sub
   Public Sub New(ByVal vVersion As Long)
     Me.New()
@@ -70,17 +70,17 @@ Public Class FileXmlDocument
   End Sub
 
   Public Sub Clear()
-    d.Clear()
+    m_files.Clear()
   End Sub
 
   Public Sub AddFile(ByVal name As String, ByVal data As String)
     If String.IsNullOrEmpty(name) Then Throw New ArgumentException("name must have a value", "name")
     ' Names differing only in case share one entry, which keeps the first name's case, and the
     ' later data replaces the earlier.
-    If d.ContainsKey(name) Then
-      d(name) = data
+    If m_files.ContainsKey(name) Then
+      m_files(name) = data
     Else
-      d.Add(name, data)
+      m_files.Add(name, data)
     End If
   End Sub
 
@@ -173,7 +173,7 @@ Public Class FileXmlDocument
       tr.WriteAttributeString("Time", m_tstamp)
     End If
 
-    For Each kv In d
+    For Each kv In m_files
       tr.WriteStartElement("FILE")
       tr.WriteAttributeString("Name", kv.Key)
       ' Nothing and empty data are both written as an empty element, and both read back as an
@@ -194,12 +194,12 @@ Public Class FileXmlDocument
         Optional ByVal callback As CountUpdate = Nothing)
     ' The callback sees 1-based positions, e.g. (1,3), (2,3), (3,3) for three files.
     Dim at = 1
-    Dim count = d.Count
-    For Each d1 In d
+    Dim count = m_files.Count
+    For Each kv In m_files
       ' Names that fail the check are skipped silently but still counted, so the callback still
       ' reaches count.
-      If IsRelativeName(d1.Key) Then
-        WriteFullFile(System.IO.Path.Combine(path, d1.Key), d1.Value)
+      If IsRelativeName(kv.Key) Then
+        WriteFullFile(System.IO.Path.Combine(path, kv.Key), kv.Value)
       End If
       If callback IsNot Nothing Then
         callback(at, count)
@@ -220,7 +220,7 @@ Public Class FileXmlDocument
   End Function
 
   Public Sub ForEachFile(ByVal act As FileAction)
-    For Each kv In d
+    For Each kv In m_files
       act(kv.Key, kv.Value)
     Next
   End Sub
