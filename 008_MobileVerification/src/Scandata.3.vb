@@ -279,22 +279,22 @@ Partial Public Class ScanData
         ''' one bin, and an empty bin takes all bins. The item must not be Nothing.
         ''' </summary>
         Public Sub Save(ByVal sb As Global.System.Text.StringBuilder, ByVal item As String, ByVal site As String, ByVal bin As String)
-            Dim bin2 As String = String.Empty
+            Dim binFilter As String = String.Empty
             If Not String.IsNullOrEmpty(bin) Then
                 ' Single quotes are doubled for the Select expression. For example, bin O'1
                 ' becomes 'O''1'. Without this a quote would end the literal early and the filter
                 ' would fail to parse.
-                bin2 = " AND Bin = '" & bin.Replace("'", "''") & "'"
+                binFilter = " AND Bin = '" & bin.Replace("'", "''") & "'"
             End If
 
             ' SITE does not allow nulls, so an empty site here selects rows stored with SITE = ''
             ' rather than rows at any site.
             If String.IsNullOrEmpty(site) Then
-                For Each line As LINESRow In Me.Select("NAME = '" & item.Replace("'", "''") & "' AND SITE = ''" & bin2)
+                For Each line As LINESRow In Me.Select("NAME = '" & item.Replace("'", "''") & "' AND SITE = ''" & binFilter)
                     line.Save(sb)
                 Next
             Else
-                For Each line As LINESRow In Me.Select("NAME = '" & item.Replace("'", "''") & "' AND SITE = '" & site.Replace("'", "''") & "'" & bin2)
+                For Each line As LINESRow In Me.Select("NAME = '" & item.Replace("'", "''") & "' AND SITE = '" & site.Replace("'", "''") & "'" & binFilter)
                     line.Save(sb)
                 Next
             End If
