@@ -233,13 +233,13 @@ Public Class FrmScan
         Dim LineCounter As Integer = 1
         Dim ln As String
         Dim cols() As String
-        Dim t As Boolean
+        Dim readNext As Boolean
         Try
             ln = Base.StateReader.ReadLine()
-            t = True
+            readNext = True
             Do While Not ln Is Nothing
                 LineCounter += 1
-                t = True
+                readNext = True
                 cols = Split(ln, vbTab)
                 ' Each record is tab-separated, and the column order must match what StateAdd and
                 ' StateClearRow write.
@@ -277,7 +277,7 @@ Public Class FrmScan
                             ln = Base.StateReader.ReadLine()
                             cols = Split(ln, vbTab)
                         Loop
-                        t = False
+                        readNext = False
                         LineCounter -= 1
                     Case "DR"
                         '0,     1,     2,   3,    4,   5
@@ -308,7 +308,7 @@ Public Class FrmScan
                             ln = Base.StateReader.ReadLine()
                             cols = Split(ln, vbTab)
                         Loop
-                        t = False
+                        readNext = False
                         LineCounter -= 1
                     ' SA and SR are only valid directly after DA or DR, where the inner loops
                     ' consume them.
@@ -352,7 +352,7 @@ Public Class FrmScan
                     Case Else
                         Throw New Exception("Unrecognized State Transaction Type: " & cols(0))
                 End Select
-                If t Then ln = Base.StateReader.ReadLine()
+                If readNext Then ln = Base.StateReader.ReadLine()
             Loop
         Catch Ex As Exception
             MsgBox("Error loading state:" & vbNewLine & vbNewLine & Ex.Message & vbNewLine & vbNewLine & "On line " & CStr(LineCounter), , "Error loading state")
@@ -751,14 +751,14 @@ Public Class FrmScan
 
 #Region " Navigation "
 
-    Private z As ZonesType
+    Private zone As ZonesType
 
     ''' <summary>
-    ''' Tab cycles from the grid to the quantity box, then Done, then back to the grid. z is set by
-    ''' the GotFocus handlers below.
+    ''' Tab cycles from the grid to the quantity box, then Done, then back to the grid. zone is set
+    ''' by the GotFocus handlers below.
     ''' </summary>
     Private Sub FrmScan_TabPress() Handles Me.TabPress
-        Select Case z
+        Select Case zone
             Case ZonesType.Grid
                 With NumTxtQty
                     .Focus()
@@ -771,16 +771,16 @@ Public Class FrmScan
     End Sub
 
     Private Sub ZoneQty_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumTxtQty.GotFocus, BtClear.GotFocus, BtAdd.GotFocus
-        z = ZonesType.Qty
+        zone = ZonesType.Qty
     End Sub
 
     Private Sub ZoneBt_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtDone.GotFocus, BtCancel.GotFocus
-        z = ZonesType.Bt
+        zone = ZonesType.Bt
     End Sub
 
 
     Private Sub ZoneGrid_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGDetail.GotFocus
-        z = ZonesType.Grid
+        zone = ZonesType.Grid
     End Sub
 
     Private Sub DGDetail_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGDetail.Resize
@@ -798,7 +798,7 @@ Public Class FrmScan
         End If
     End Sub
 
-    Private Sub UDQty_MouseUp(ByVal sender As Object)
+    Private Sub UDQty_MoveUp(ByVal sender As Object)
         If BtAdd.Enabled Then
             BtAdd.Focus()
         End If
@@ -818,7 +818,7 @@ Public Class FrmScan
     End Sub
 
 
-    Private Sub BtClear_MouseDown(ByVal sender As Object) Handles BtClear.MoveRight, BtClear.MoveDown
+    Private Sub BtClear_MoveDown(ByVal sender As Object) Handles BtClear.MoveRight, BtClear.MoveDown
         If BtAdd.Enabled Then
             BtAdd.Focus()
         Else
