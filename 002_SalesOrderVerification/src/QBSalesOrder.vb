@@ -730,7 +730,6 @@ Public Class QBSalesOrder
 
         'Get Item Lines
         'Create Message Set Request Object
-        Dim i2 As Integer = 0
         Dim MsgSetRequest As IMsgSetRequest = Sess.CreateMsgSetRequest(qbd.QBFileInfo(0).Country, qbd.QBFileInfo(0).XmlMajor, qbd.QBFileInfo(0).XmlMinor)
         'Get the invoice
         With MsgSetRequest.AppendSalesOrderQueryRq

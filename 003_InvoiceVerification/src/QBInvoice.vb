@@ -78,7 +78,7 @@ Public Class QBInvoice
         Me.Show()
         Me.Text = "Getting Invoices"
 
-        Dim i, c As Integer
+        Dim i As Integer
 
         Dim req As IMsgSetRequest = MyBase.Sess.CreateMsgSetRequest(QBD.QBFileInfo(0).Country, QBD.QBFileInfo(0).XmlMajor, QBD.QBFileInfo(0).XmlMinor)
 
@@ -138,7 +138,7 @@ Public Class QBInvoice
         Me.Show()
         Me.Text = "Getting Invoices"
 
-        Dim i, c As Integer
+        Dim i As Integer
 
         Dim req As IMsgSetRequest = MyBase.Sess.CreateMsgSetRequest(QBD.QBFileInfo(0).Country, QBD.QBFileInfo(0).XmlMajor, QBD.QBFileInfo(0).XmlMinor)
 
