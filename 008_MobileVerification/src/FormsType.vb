@@ -21,6 +21,4 @@ Public Enum FormsType
     ExChoose = 8
     OfficeID = 9
     Back = 10
-    Retreat = Back
-    FrmDetail = Detail
 End Enum

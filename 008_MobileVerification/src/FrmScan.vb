@@ -445,7 +445,7 @@ Public Class FrmScan
         If Not scanRow Is Nothing Then
             ' Auto-prompt rows leave this form for detail entry and are not counted here.
             If scanRow.isAutoPrompt Then
-                Close(FormsType.FrmDetail, New FrmDetail.DetailPrams(FormsType.Scan, scanRow))
+                Close(FormsType.Detail, New FrmDetail.DetailPrams(FormsType.Scan, scanRow))
             Else
                 ' The order is total, then detail row, then state file. Replay rebuilds both
                 ' tables from the single SC record.
@@ -473,7 +473,7 @@ Public Class FrmScan
     End Sub
 
     Private Sub MuDetail_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MuDetail.Click
-        Close(FormsType.FrmDetail, New FrmDetail.DetailPrams(FormsType.Scan, CurRow))
+        Close(FormsType.Detail, New FrmDetail.DetailPrams(FormsType.Scan, CurRow))
     End Sub
 
     Private Sub MuSort_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MuSort.Click

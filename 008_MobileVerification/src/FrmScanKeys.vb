@@ -365,7 +365,7 @@ Public Class FrmScanKeys
         If MsgBox("Any Changes May Be Lost." & ControlChars.CrLf & ControlChars.CrLf & _
         "Are You Sure?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             StateEnd()
-            Me.Close(FormsType.Retreat, Nothing)
+            Me.Close(FormsType.Back, Nothing)
         End If
     End Sub
 
@@ -373,7 +373,7 @@ Public Class FrmScanKeys
         ' Done saves before closing, while Cancel closes without saving.
         ScanData.CurRow.SaveFile()
         StateEnd()
-        Me.Close(FormsType.Retreat, Nothing)
+        Me.Close(FormsType.Back, Nothing)
     End Sub
 
     ''' <summary>
