@@ -94,9 +94,9 @@ Namespace QBAccountBase
         ''' </summary>
         Public Overridable Sub SetUpPrintMenus(ByRef Menu As ToolStripMenuItem, ByVal Handler As EventHandler)
             If Menu.DropDownItems.Count > 0 Then Exit Sub
-            AddMenu(Menu, "All Pick Lists", Handler, MenuModeType.Multi)
-            AddMenu(Menu, "Pick List", Handler, MenuModeType.Multi)
-            If HasPackingSlip Then AddMenu(Menu, "Packing Slip", Handler, MenuModeType.Single)
+            AddMenu(Menu, "All Pick Lists", Handler, MenuModeType.PickList)
+            AddMenu(Menu, "Pick List", Handler, MenuModeType.PickList)
+            If HasPackingSlip Then AddMenu(Menu, "Packing Slip", Handler, MenuModeType.PackList)
         End Sub
 #End Region
 

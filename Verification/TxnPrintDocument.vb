@@ -20,7 +20,7 @@ Namespace Verification
             DocumentName = base.ProgramName & " - " & title
             For Each t As QBData.TransactionRow In rows
                 Dim l As New List(Of String)
-                Dim slip As Boolean = (mode = MenuModeType.Single)
+                Dim slip As Boolean = (mode = MenuModeType.PackList)
                 l.Add(base.ProgramName)
                 l.Add(If(slip, "Packing Slip", "Pick List") & " - " & base.TxnLong & " #" & Field(t, "RefN"))
                 l.Add(base.Entity & ": " & Field(t, "Name"))

@@ -7,15 +7,11 @@ Namespace Verification
     End Enum
 
     ''' <summary>
-    ''' The layout a print menu asks for (Multi and PickList: a pick list; Single and PackList: a
-    ''' packing slip), and Invoice: the transaction type that shows an invoice in QuickBooks.
+    ''' The layout a print menu asks for: a pick list or a packing slip.
     ''' </summary>
     Public Enum MenuModeType As Integer
-        Multi = 0
-        [Single] = 1
         PickList = 0
         PackList = 1
-        Invoice = 12
     End Enum
 
     ''' <summary>

@@ -561,9 +561,9 @@ Public Class QBSalesOrder
 
 #Region "New Form Functions"
     Public Overrides Sub SetUpPrintMenus(ByRef Menu As System.Windows.Forms.ToolStripMenuItem, ByVal Handler As System.EventHandler)
-        AddMenu(Menu, "All Pick Lists", Handler, MenuModeType.Multi)
-        AddMenu(Menu, "Pick List", Handler, MenuModeType.Multi)
-        AddMenu(Menu, "Packing Slip", Handler, MenuModeType.Single)
+        AddMenu(Menu, "All Pick Lists", Handler, MenuModeType.PickList)
+        AddMenu(Menu, "Pick List", Handler, MenuModeType.PickList)
+        AddMenu(Menu, "Packing Slip", Handler, MenuModeType.PackList)
         MyBase.SetUpPrintMenus(Menu, Handler)
     End Sub
     Public Overrides ReadOnly Property NewTxnName() As String

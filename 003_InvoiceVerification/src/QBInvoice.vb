@@ -751,7 +751,7 @@ Public Class QBInvoice
 
     Public Overrides ReadOnly Property TxnPopupType() As String
         Get
-            Return MenuModeType.Invoice
+            Return CStr(ENTxnDisplayModTxnType.tdmttInvoice)
         End Get
     End Property
 End Class
